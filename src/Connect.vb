@@ -43,6 +43,7 @@ Public Class Connect
         Try
             If RemoveMode = Extensibility.ext_DisconnectMode.ext_dm_UserClosed Then
 
+                cmdBars = CType(applicationObject, Microsoft.Office.Interop.Outlook.Application).ActiveExplorer().CommandBars
                 stdCommandBar = cmdBars.Item("Standard")
                 sysButton = stdCommandBar.FindControl(, , "chosesys")
                 sysButton.Delete()
@@ -70,9 +71,9 @@ Public Class Connect
             Dim addin1AsAddIn As Object
             Dim t As Type
             t = addInInst.GetType
-            ' addInInst is typed Object, so ProgID is read by late binding. The value is needed as
-            ' the key into COMAddIns.
-            addin1AsAddIn = t.InvokeMember("ProgID", System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.GetProperty, Nothing, addInInst, Nothing)
+            ' addInInst is typed Object, so ProgID is read by late binding, as an instance member.
+            ' The value is needed as the key into COMAddIns.
+            addin1AsAddIn = t.InvokeMember("ProgID", System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.GetProperty, Nothing, addInInst, Nothing)
             Dim strAddinProgId As String
             strAddinProgId = CType(addin1AsAddIn, String)
             outApp = CType(application, Microsoft.Office.Interop.Outlook.Application)

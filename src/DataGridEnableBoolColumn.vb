@@ -24,13 +24,6 @@ Public Class DataGridEnableBoolColumn
     Dim lockValue As Boolean = False
     Dim beingEdited As Boolean = False
     ''' <summary>
-    ''' GetKeyState returns a negative Short while the key is held down.
-    ''' </summary>
-    Public Declare Function GetKeyState Lib "user32.dll" _
-    (ByVal nVirtKey As Integer) As Short
-
-
-    ''' <summary>
     ''' Virtual-key code for the space bar.
     ''' </summary>
     Public Const VK_SPACE = &H20
@@ -99,10 +92,24 @@ Public Class DataGridEnableBoolColumn
 
     End Sub
 
+    ''' <summary>
+    ''' Mono's DataGrid aborts the edit of the current cell whenever a table style changes, also
+    ''' while the grid has no rows yet, and then fails to find that cell's bounds. There is no
+    ''' edit to undo then.
+    ''' </summary>
+    Protected Overrides Sub Abort(ByVal rowNum As Integer)
+        Try
+            MyBase.Abort(rowNum)
+        Catch ex As IndexOutOfRangeException
+        End Try
+    End Sub
+
     Protected Overloads Overrides Function Commit(ByVal dataSource As System.Windows.Forms.CurrencyManager, ByVal rowNum As Integer) As Boolean
         lockValue = True
         beingEdited = False
 
+        ' Mono's DataGrid also commits the current cell of a grid that has no rows yet.
+        If rowNum >= dataSource.Count Then Return True
         Return MyBase.Commit(dataSource, rowNum)
     End Function
 
@@ -112,8 +119,7 @@ Public Class DataGridEnableBoolColumn
         Dim coordinate As Boolean = Control.MouseButtons = Windows.Forms.MouseButtons.Left AndAlso _
                 thisDataGrid.GetCellBounds(thisDataGrid.CurrentCell).Contains(mousePosition)
 
-        Dim changedWithSpace As Boolean = (thisDataGrid.Focused AndAlso coordinate) _
-                                 OrElse (GetKeyState(VK_SPACE) < 0)
+        Dim changedWithSpace As Boolean = (thisDataGrid.Focused AndAlso coordinate)
 
         ' Each call flips saveValue and reports the flipped value, so successive paints report
         ' alternating True and False values.

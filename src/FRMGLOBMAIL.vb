@@ -182,7 +182,9 @@ Public Class frmGlobMail
                     If (oMI.Attachments.Count) > 0 Then
                         ' Outlook attachment collections are 1-based, so grid row count holds
                         ' attachment count + 1. The save loops in Button1_Click rely on the
-                        ' same row-to-attachment mapping.
+                        ' same row-to-attachment mapping. Mono's DataGrid fails on the first row
+                        ' added to an empty read-only grid, so the rows are loaded unbound.
+                        AttchDataGrid.DataSource = Nothing
                         For count = (0) To (oMI.Attachments.Count) - 1
                             If bo Then
                                 ' One grid row per attachment, in column order. The values are
@@ -204,6 +206,7 @@ Public Class frmGlobMail
                             ' blocks editors through the MouseDown bounds check.
                             numOfRowInGrid = count + 1
                         Next
+                        AttchDataGrid.DataSource = attchDataTable
                     End If
                     i = 8
                     ' A mail without attachments can only be saved as a mail.

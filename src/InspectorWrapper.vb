@@ -845,10 +845,9 @@ Public Class InspectorWrapper
             CbbDairySync.Delete()
         End If
 
-        ' These look up the controls again by tag and delete whatever is found. If nothing is
-        ' found, the Remove method shows its error message.
+        ' This looks the task button up again by tag and deletes it. If nothing is found, the
+        ' Remove method shows its error message.
         CBBMishTaskRemove()
-        CBBMishMailRemove()
 
         ' The fields are not cleared by these calls. DisposeObject takes obj ByVal, so setting obj
         ' to Nothing there only clears the parameter.

@@ -135,6 +135,9 @@ Public Class frmMishMail
                 ' grid row i is attachment i + 1. The save loop and SaveFileInMish rely on the
                 ' same offset.
                 If oaiIW.thisMail.Attachments.Count > 0 Then
+                    ' Mono's DataGrid fails on the first row added to an empty read-only grid, so
+                    ' the rows are loaded while the grid is unbound.
+                    AttchDataGrid.DataSource = Nothing
                     For i = 0 To (oaiIW.thisMail.Attachments.Count - 1)
                         If first = True Then
                             ' Column 8 alternates True and False row by row, starting with True on
@@ -150,6 +153,7 @@ Public Class frmMishMail
                         ' numOfRowInGrid, such as the DataGrid's empty new-row line.
                         numOfRowInGrid = i + 1
                     Next i
+                    AttchDataGrid.DataSource = dataTable
                 End If
                 ' With no attachments, the attachment and both-modes are disabled, so only the
                 ' message itself can be saved.

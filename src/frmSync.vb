@@ -70,7 +70,7 @@ Public Class frmSync
 
         Try
             objNS = oai.oApp.GetNamespace("MAPI")
-            objFolder = objNS.GetDefaultFolder(oai.oApp.OlDefaultFolders.olFolderCalendar)
+            objFolder = objNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar)
             colJournal = objFolder.Items
         Catch ex As Exception
             ' After a failure here, colJournal stays Nothing or holds an earlier click's items, so
@@ -82,7 +82,7 @@ Public Class frmSync
         Try
             ' Outlook Items collections are 1-based.
             For i = 1 To colJournal.Count
-                If colJournal.Item(i).MessageClass = Microsoft.Office.Interop.Outlook.OlObjectClass.olJournal Then
+                If colJournal.Item(i).Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olJournal Then
 
                     objJournalItem = colJournal.Item(i)
                     MsgBox("Outlook.OlObjectClass.olJournal" & objJournalItem.CreationTime.ToString)
