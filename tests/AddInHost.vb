@@ -45,6 +45,13 @@ Public Class AddInHost
         addIn.OnConnection(App, Extensibility.ext_ConnectMode.ext_cm_Startup, App.COMAddIns.Add("TorreVia.Connect"), custom)
     End Sub
 
+    ''' <summary>The add-in's core, as Connect hands it out.</summary>
+    Public ReadOnly Property Core As TorreVia.OutAddIn
+        Get
+            Return CType(addIn, TorreVia.Connect).GetAddin()
+        End Get
+    End Property
+
     Public Shared ReadOnly Property BinFolder As String
         Get
             Return IO.Path.GetDirectoryName(GetType(AddInHost).Assembly.Location)
@@ -98,6 +105,28 @@ Public Class AddInHost
         Next
         Pump()
         Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not before.Contains(f))
+    End Function
+
+    ''' <summary>The control of the form with this name.</summary>
+    Public Shared Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T
+        Return CType(form.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>Raises an event of a control as Windows Forms does (OnKeyDown, OnClick, OnGotFocus ...).</summary>
+    Public Shared Sub Raise(ByVal ctl As Control, ByVal onEvent As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {e})
+        Pump(50)
+    End Sub
+
+    ''' <summary>Types text into the control and presses Enter.</summary>
+    Public Shared Sub Enter(ByVal ctl As Control, ByVal text As String)
+        ctl.Text = text
+        Raise(ctl, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+    End Sub
+
+    ''' <summary>The texts a list shows.</summary>
+    Public Shared Function Items(ByVal list As ComboBox) As String()
+        Return list.Items.Cast(Of Object)().Select(Function(i) list.GetItemText(i)).ToArray()
     End Function
 
     ''' <summary>Lets the message loop run for a while.</summary>
