@@ -16,12 +16,15 @@ Public Class AddInHost
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly addIn As Object
     Private ReadOnly db As DbConnection
+    Private ReadOnly previousDirectory As String = Environment.CurrentDirectory
     Private WithEvents closer As New Timer With {.Interval = 30}
 
     ''' <summary>settings are name=value lines that replace the defaults; data is SQL run on the
     ''' new database before the add-in loads.</summary>
     Public Sub New(Optional ByVal data As String = "", Optional ByVal settings As String = "")
         IO.Directory.CreateDirectory(Folder)
+        ' Paths the add-in names (C:\masig\...) land in the temp folder.
+        Environment.CurrentDirectory = Folder
         db = DbProviderFactories.GetFactory("Mono.Data.Sqlite").CreateConnection()
         db.ConnectionString = "Data Source=" & IO.Path.Combine(Folder, "TorreVia.db")
         db.Open()
@@ -156,6 +159,7 @@ Public Class AddInHost
         addIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UserClosed, custom)
         closer.Stop()
         db.Close()
+        Environment.CurrentDirectory = previousDirectory
         IO.Directory.Delete(Folder, True)
     End Sub
 End Class
