@@ -80,7 +80,7 @@ Module Program
             For Each form As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
                 Console.WriteLine("form: " & form.Name & " - " & form.Text)
             Next
-            While System.Windows.Forms.Application.OpenForms.Count > 0
+            While System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Any(Function(f) f.Visible)
                 System.Windows.Forms.Application.DoEvents()
                 System.Threading.Thread.Sleep(20)
             End While

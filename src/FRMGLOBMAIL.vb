@@ -1889,10 +1889,10 @@ Public Class frmGlobMail
                 Filecmb.Items.Clear()
                 arrCust = New ArrayList
                 arrFile = New ArrayList
-                ' Label1's text selects the pair of query modes: 3/4, 5/6 or 7/8. lblCust's
+                ' Label1's text selects the pair of query modes: 3/4, 5/6 or 7/8. lblFile's
                 ' text picks one mode from each pair.
                 If Label1.Text = "תיק אזרחי" Then
-                    If lblCust.Text = "שם תיק" Then
+                    If lblFile.Text = "שם תיק" Then
 
                         If incCloseFile.Checked Then
                             fileRs = oai.GetRecordsetToForm(FileBimshTB.Text, "Filecmb", 3, "", "", True)
@@ -1910,7 +1910,7 @@ Public Class frmGlobMail
                         End If
                     End If
                 ElseIf Label1.Text = "מס פוליסה" Then
-                    If lblCust.Text = "שם תיק" Then
+                    If lblFile.Text = "שם תיק" Then
                         If incCloseFile.Checked Then
                             fileRs = oai.GetRecordsetToForm(FileBimshTB.Text, "Filecmb", 5, "", "", True)
                         Else
@@ -1924,7 +1924,7 @@ Public Class frmGlobMail
                         End If
                     End If
                 ElseIf Label1.Text = "מס תביעה" Then
-                    If lblCust.Text = "שם תיק" Then
+                    If lblFile.Text = "שם תיק" Then
                         If incCloseFile.Checked Then
                             fileRs = oai.GetRecordsetToForm(FileBimshTB.Text, "Filecmb", 7, "", "", True)
                         Else
