@@ -721,23 +721,8 @@ Public Class InspectorWrapper
     Private Sub CbbDairySync_click(ByVal Ctrl As CommandBarButton, _
        ByRef CancelDefault As Boolean) Handles CbbDairySync.Click
         Dim fSync As New frmSync()
-        Try
-            Me.oai.openConnection()
-            oai.openDcfn()
-        Catch ex As SystemException
-        End Try
-
-        If oai.oleDbConn.State = ConnectionState.Open Then
-            Try
-                With fSync
-                    .oai = Me.oai
-                    .Show()
-                    System.Windows.Forms.Application.DoEvents()
-                End With
-            Catch ex As SystemException
-                MsgBox("fSync Exception: " & Err.Description, MsgBoxStyle.OKOnly)
-            End Try
-        End If
+        fSync.oai = Me.oai
+        oai.showForm(fSync)
     End Sub
 #End Region
 

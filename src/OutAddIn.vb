@@ -99,21 +99,28 @@ Public Class OutAddIn
 
     Private Sub CBBGlobMail_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles CBBGlobMail.Click
         Dim fGlobMail As New frmGlobMail()
+        fGlobMail.oai = Me
+        showForm(fGlobMail)
+    End Sub
+
+    ''' <summary>
+    ''' Shows a form the way the item windows' buttons do: it opens the connection and dcfn on the
+    ''' current system's TPA020 row (forward-only, read-only), and shows the form when the
+    ''' connection is open.
+    ''' </summary>
+    Friend Sub showForm(ByVal form As System.Windows.Forms.Form)
         Try
             openConnection()
-            openDcfn()
+            dcfn.Open(NewCommand("SELECT * FROM TPA020 WHERE TPA020.ID = ?", New Object() {currSys}), , 0, 1)
         Catch ex As SystemException
         End Try
 
         If oleDbConn.State = ConnectionState.Open Then
             Try
-                With fGlobMail
-                    .oai = Me
-                    .Show()
-                    System.Windows.Forms.Application.DoEvents()
-                End With
+                form.Show()
+                System.Windows.Forms.Application.DoEvents()
             Catch ex As SystemException
-                MsgBox("CBBGlobMail_Click Exception: " & Err.Description, MsgBoxStyle.OKOnly)
+                MsgBox(form.Name & " Exception: " & Err.Description, MsgBoxStyle.OKOnly)
             End Try
         End If
     End Sub
@@ -135,14 +142,6 @@ Public Class OutAddIn
         If oleDbConn.State = ConnectionState.Open Then
             oleDbConn.Close()
         End If
-    End Sub
-
-    ''' <summary>
-    ''' Opens dcfn on the current system's TPA020 row, forward-only and read-only, as the item
-    ''' windows' buttons do.
-    ''' </summary>
-    Friend Sub openDcfn()
-        dcfn.Open(NewCommand("SELECT * FROM TPA020 WHERE TPA020.ID = ?", New Object() {currSys}), , 0, 1)
     End Sub
 
     ''' <summary>

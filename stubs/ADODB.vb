@@ -15,7 +15,6 @@ Namespace ADODB
     Public Enum CursorTypeEnum
         adOpenUnspecified = -1
         adOpenForwardOnly = 0
-        adOpenKeyset = 1
         adOpenDynamic = 2
         adOpenStatic = 3
     End Enum
@@ -23,7 +22,6 @@ Namespace ADODB
     Public Enum LockTypeEnum
         adLockUnspecified = -1
         adLockReadOnly = 1
-        adLockPessimistic = 2
         adLockOptimistic = 3
     End Enum
 
@@ -144,12 +142,6 @@ Namespace ADODB
         Public Sub Append(ByVal [Object] As Parameter)
             list.Add([Object])
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
     End Class
 
     Public Class Parameter
@@ -391,8 +383,6 @@ Namespace ADODB
     End Class
 
     Public Class Fields
-        Implements IEnumerable
-
         Private ReadOnly rs As Recordset
 
         Friend Sub New(ByVal rs As Recordset)
@@ -410,10 +400,6 @@ Namespace ADODB
                 Return rs.names.Count
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Enumerable.Range(0, Count).Select(Function(i) New Field(rs, i)).GetEnumerator()
-        End Function
     End Class
 
     Public Class Field

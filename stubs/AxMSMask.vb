@@ -22,7 +22,7 @@ Namespace AxMSMask
 
         Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
             MyBase.OnKeyDown(e)
-            RaiseEvent KeyDownEvent(Me, New MaskEdBoxEvents_KeyDownEvent(CShort(e.KeyValue), CShort(CInt(e.Modifiers) >> 16)))
+            RaiseEvent KeyDownEvent(Me, New MaskEdBoxEvents_KeyDownEvent(CShort(e.KeyValue)))
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
@@ -34,11 +34,9 @@ Namespace AxMSMask
 
     Public Class MaskEdBoxEvents_KeyDownEvent
         Public keyCode As Short
-        Public shift As Short
 
-        Public Sub New(ByVal keyCode As Short, ByVal shift As Short)
+        Public Sub New(ByVal keyCode As Short)
             Me.keyCode = keyCode
-            Me.shift = shift
         End Sub
     End Class
 

@@ -3,7 +3,6 @@
 Namespace Extensibility
 
     Public Enum ext_ConnectMode
-        ext_cm_AfterStartup = 0
         ext_cm_Startup = 1
     End Enum
 

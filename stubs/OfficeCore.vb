@@ -46,7 +46,6 @@ Namespace Microsoft.Office.Core
 
         Public Function Add(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Parameter As Object = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBarButton
             Dim btn As New CommandBarButton(Me)
-            btn.Parameter = CStr(Parameter)
             list.Add(btn)
             Return btn
         End Function
@@ -77,7 +76,6 @@ Namespace Microsoft.Office.Core
         Public Property TooltipText As String = ""
         Public Property Style As MsoButtonStyle
         Public Property Visible As Boolean = True
-        Public Property Parameter As String = ""
 
         Public Event Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
 
@@ -106,11 +104,9 @@ Namespace Microsoft.Office.Core
             Return addIn
         End Function
 
-        ''' <summary>By ProgID (or 1-based position), as Office's COMAddIns.Item.</summary>
         Default Public ReadOnly Property Item(ByVal Index As Object) As COMAddIn
             Get
-                If TypeOf Index Is String Then Return list.Find(Function(a) a.ProgID = CStr(Index))
-                Return list(CInt(Index) - 1)
+                Return list.Find(Function(a) a.ProgID = CStr(Index))
             End Get
         End Property
     End Class

@@ -15,7 +15,6 @@ Namespace Microsoft.Office.Interop.Outlook
     End Enum
 
     Public Enum OlSaveAsType
-        olTXT = 0
         olMSG = 3
     End Enum
 
@@ -26,11 +25,9 @@ Namespace Microsoft.Office.Interop.Outlook
 
     Public Enum OlDefaultFolders
         olFolderCalendar = 9
-        olFolderInbox = 6
     End Enum
 
     Public Enum OlInspectorClose
-        olSave = 0
         olDiscard = 1
     End Enum
 
@@ -86,18 +83,6 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Sub Add(ByVal item As Object)
             list.Add(item)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Object
-            Get
-                Return list(Index - 1)
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return list.GetEnumerator()
@@ -186,7 +171,6 @@ Namespace Microsoft.Office.Interop.Outlook
         Inherits ItemBase
 
         Public Property SenderName As String = ""
-        Public Property [To] As String = ""
         Public Property ReceivedTime As Date = New Date(4501, 1, 1)
         Public Property Sent As Boolean
         Public Property FlagStatus As OlFlagStatus
@@ -204,7 +188,6 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Sub SaveAs(ByVal Path As String, Optional ByVal Type As Object = Nothing)
             Dim text As New System.Text.StringBuilder
             text.AppendLine("From: " & SenderName)
-            text.AppendLine("To: " & [To])
             text.AppendLine("Subject: " & Subject)
             text.AppendLine("Received: " & ReceivedTime.ToString("yyyy-MM-dd HH:mm:ss"))
             For Each att As Attachment In Attachments
