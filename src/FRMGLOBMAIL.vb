@@ -474,6 +474,7 @@ Public Class frmGlobMail
         custRs = New ADODB.Recordset
 
         If e.KeyValue = Keys.Enter Then
+            e.SuppressKeyPress = True
             ' A customer search leaves file-first mode, so picking the customer reloads its
             ' file list again.
             If searchPos.Checked Then
@@ -600,6 +601,7 @@ Public Class frmGlobMail
     Private Sub Filecmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filecmb.KeyDown
         fileRs = New ADODB.Recordset
         If e.KeyValue = Keys.Enter Then
+            e.SuppressKeyPress = True
             If Filecmb.SelectedIndex > -1 Then
                 If oai.TatFlag Then
                     tatcmb.Focus()
@@ -846,6 +848,7 @@ Public Class frmGlobMail
     Private Sub tatcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tatcmb.KeyDown
         tatRs = New ADODB.Recordset
         If e.KeyValue = Keys.Enter Then
+            e.SuppressKeyPress = True
             Try
 
                 tatcmb.DataSource = Nothing

@@ -398,6 +398,7 @@ Partial Public Class frmContacts
     Private Sub Custcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Custcmb.KeyDown
         custRs = New ADODB.RecordsetClass
         If e.KeyValue = Windows.Forms.Keys.Enter Then
+            e.SuppressKeyPress = True
             If Custcmb.SelectedIndex > -1 Then
                 'run the next stage if the item is selected from a list 
                 Filecmb.Focus()
@@ -571,6 +572,7 @@ Partial Public Class frmContacts
     Private Sub Filecmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filecmb.KeyDown
         fileRs = New ADODB.RecordsetClass
         If e.KeyValue = Windows.Forms.Keys.Enter And Custcmb.SelectedIndex >= 0 Then
+            e.SuppressKeyPress = True
             'run the next stage if the item is selected from a list
             If Filecmb.SelectedIndex > -1 Then
                 If oai.TatFlag Then
@@ -617,6 +619,7 @@ Partial Public Class frmContacts
     Private Sub tatcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tatcmb.KeyDown
         tatRs = New ADODB.RecordsetClass
         If e.KeyValue = Windows.Forms.Keys.Enter Then
+            e.SuppressKeyPress = True
             If tatcmb.SelectedIndex > -1 Then
                 btnSave.Focus()
                 Exit Sub

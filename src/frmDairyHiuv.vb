@@ -84,6 +84,7 @@ Public Class frmDairyHiuv
     Private Sub Custcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Custcmb.KeyDown
         custRs = New ADODB.Recordset
         If e.KeyValue = Keys.Enter Then
+            e.SuppressKeyPress = True
             If Custcmb.SelectedIndex > -1 Then
                 Filecmb.Focus()
             Else
@@ -141,6 +142,7 @@ Public Class frmDairyHiuv
         Dim shoras As String
         ' A file search needs a selected customer, because the search is scoped by its number.
         If e.KeyValue = Keys.Enter And Custcmb.SelectedIndex >= 0 Then
+            e.SuppressKeyPress = True
             If Filecmb.SelectedIndex > -1 Then
                 Amount_Total.Focus()
             Else

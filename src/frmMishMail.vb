@@ -369,6 +369,7 @@ Public Class frmMishMail
     Private Sub Custcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Custcmb.KeyDown
         custRs = New ADODB.RecordsetClass
         If e.KeyValue = 13 Then
+            e.SuppressKeyPress = True
             ' Typing a customer search returns to customer-first mode.
             If Me.searchPos.Checked = True Then Me.searchPos.Checked = False
             ' Enter on an already selected customer moves to the file box without querying again.
@@ -493,6 +494,7 @@ Public Class frmMishMail
     Private Sub Filecmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filecmb.KeyDown
         fileRs = New ADODB.RecordsetClass
         If e.KeyValue = 13 Then
+            e.SuppressKeyPress = True
             ' Enter on an already selected file only moves focus; it does not run the query again.
             ' Focus goes to the sub-case list when sub-cases are on.
             If Me.Filecmb.SelectedIndex > -1 Then
@@ -717,6 +719,7 @@ Public Class frmMishMail
     Private Sub tatcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tatcmb.KeyDown
         tatRs = New ADODB.RecordsetClass
         If e.KeyValue = 13 Then
+            e.SuppressKeyPress = True
             Try
                 Me.tatcmb.DataSource = Nothing
                 Me.tatcmb.Items.Clear()

@@ -109,6 +109,7 @@ Public Class frmMishMailAdd
         custRs = New ADODB.Recordset
         Dim sql As String
         If e.KeyValue = 13 Then
+            e.SuppressKeyPress = True
             ' Enter with an item already chosen only moves on to the file box. Enter with free
             ' text runs a search.
             If Custcmb.SelectedIndex > -1 Then
@@ -223,6 +224,7 @@ Public Class frmMishMailAdd
         fileRs = New ADODB.Recordset
         Dim sql As String
         If e.KeyValue = 13 Then
+            e.SuppressKeyPress = True
             If Filecmb.SelectedIndex > -1 Then
                 If oai.TatFlag = True Then
                     tatcmb.Focus()
@@ -482,6 +484,7 @@ Public Class frmMishMailAdd
         tatRs = New ADODB.Recordset
         Dim sql As String
         If e.KeyValue = 13 Then
+            e.SuppressKeyPress = True
 
             Try
                 tatcmb.DataSource = Nothing

@@ -121,10 +121,17 @@ Public Class AddInHost
         Pump(50)
     End Sub
 
-    ''' <summary>Types text into the control and presses Enter.</summary>
+    ''' <summary>Types text into the control and presses Enter. As on the keyboard, the KeyPress
+    ''' (carriage return) follows unless KeyDown suppressed it, in a list on the list's own text
+    ''' box, where Mono's ComboBox drops its selected index.</summary>
     Public Shared Sub Enter(ByVal ctl As Control, ByVal text As String)
         ctl.Text = text
-        Raise(ctl, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Dim key As New KeyEventArgs(Keys.Enter)
+        Raise(ctl, "OnKeyDown", key)
+        If key.SuppressKeyPress Then Exit Sub
+        Dim box As Control = ctl
+        If TypeOf ctl Is ComboBox Then box = GetType(ComboBox).GetField("textbox_ctrl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ctl)
+        Raise(box, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
     End Sub
 
     ''' <summary>The texts a list shows.</summary>
