@@ -1265,6 +1265,7 @@ Public Class frmGlobMail
                 Me.datagridtextBox0.currentRow = numOfRowInGrid - 1
                 Me.datagridtextBox0.oldRow = 0
             End If
+            Me.AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
         Catch ex As Exception
         End Try
     End Sub
@@ -1854,6 +1855,7 @@ Public Class frmGlobMail
                 Me.datagridtextBox0.currentRow = numOfRowInGrid - 1
                 Me.datagridtextBox0.oldRow = 0
             End If
+            Me.AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
         Catch ex As Exception
         End Try
 

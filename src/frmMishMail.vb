@@ -1032,6 +1032,7 @@ Public Class frmMishMail
                 datagridtextBox0.currentRow = numOfRowInGrid - 1
                 datagridtextBox0.oldRow = 0
             End If
+            AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
         Catch exp As Exception
         End Try
     End Sub
@@ -1485,6 +1486,7 @@ Public Class frmMishMail
                 datagridtextBox0.currentRow = numOfRowInGrid - 1
                 datagridtextBox0.oldRow = 0
             End If
+            AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
 
         Catch exp As Exception
 

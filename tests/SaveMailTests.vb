@@ -36,6 +36,24 @@ Public Class SaveMailTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SelectAllFilesEveryAttachment()
+        Using host As New AddInHost(TestData.Office)
+            Dim mail As New MailItem With {.Subject = "Three"}
+            For Each name As String In {"a.pdf", "b.txt", "c.doc"}
+                File.WriteAllText(Path.Combine(host.Folder, name), name)
+                mail.Attachments.Add(Path.Combine(host.Folder, name))
+            Next
+            Dim form As Form = host.Click(host.Open(mail).CommandBars, "MishMailSave")
+            AddInHost.Enter(AddInHost.Find(Of ComboBox)(form, "Custcmb"), "כה")
+            AddInHost.Find(Of RadioButton)(form, "ImportAttchBtn").Checked = True
+            AddInHost.Find(Of CheckBox)(form, "cbSelectAll").Checked = True
+            AddInHost.Find(Of Button)(form, "Button1").PerformClick()
+            AddInHost.Pump()
+            Assert.Equal({"pdf", "txt", "doc"}, host.Rows("SELECT extantion FROM TLB035_Word_doc ORDER BY Doc_No"))
+        End Using
+    End Sub
+
     Private Const Documents As String = "INSERT INTO TLB035_Word_doc (System_No, Account_No_001, File_No, Doc_No) VALUES " &
         "('00001', '0000000000000123', '0000000000000000000000077', '0000004'), ('00001', '0000000000000123', '0000000000000000000000078', '0000007'), " &
         "('00001', '0000000000000456', '0000000000000000000000090', '0000009');"
