@@ -22,7 +22,7 @@ Namespace AxMSMask
 
         Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
             MyBase.OnKeyDown(e)
-            RaiseEvent KeyDownEvent(Me, New MaskEdBoxEvents_KeyDownEvent(CShort(e.KeyValue)))
+            RaiseEvent KeyDownEvent(Me, New MaskEdBoxEvents_KeyDownEvent(CShort(e.KeyCode)))
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
