@@ -6,7 +6,7 @@
 '   Example.exe [--select] [--click Tag] kind [Name=Value ...] [attachment files ...] [kind ...]
 '
 ' kind is mail, contact, appointment or journal. Without --select the first item opens in an
-' item window; appointments and journals also go into the calendar folder.
+' item window; appointments also go into the calendar folder and journals into the journal folder.
 Imports Microsoft.Office.Interop.Outlook
 
 Module Program
@@ -46,8 +46,10 @@ Module Program
         End If
 
         Dim calendar As Items = app.GetNamespace("MAPI").GetDefaultFolder(OlDefaultFolders.olFolderCalendar).Items
+        Dim journal As Items = app.GetNamespace("MAPI").GetDefaultFolder(OlDefaultFolders.olFolderJournal).Items
         For Each item As ItemBase In items
-            If TypeOf item Is AppointmentItem Or TypeOf item Is JournalItem Then calendar.Add(item)
+            If TypeOf item Is AppointmentItem Then calendar.Add(item)
+            If TypeOf item Is JournalItem Then journal.Add(item)
             If selectMails Then explorer.Selection.Add(item)
         Next
 

@@ -81,6 +81,9 @@ Partial Public Class frmContacts
             If Filecmb.Text = "" Then
                 strFields = strFields & ", File_No_Phone, system_no, Att_No, type"
                 strValues = strValues & ",'9999999999999999999999999','" & oai.currSys & "', '999', 'kes'"
+            ElseIf Filecmb.SelectedIndex < 0 Or (tatcmb.Text <> "" And tatcmb.SelectedIndex < 0) Then
+                MsgBox("בחר תיק", MsgBoxStyle.Critical)
+                Exit Sub
             ElseIf tatcmb.Text = "" Then
                 strFields = strFields & ", File_No_Phone, system_no, Att_No, type"
                 strValues = strValues & ",'" & Filecmb.SelectedValue.ToString & "','" & oai.currSys & "', '999', 'kes'"
@@ -235,14 +238,14 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.BusinessFaxNumber <> "" Then
                 If oaiIW.thisContact.BusinessFaxNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.BusinessFaxNumber).Substring(0, 255)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.BusinessFaxNumber), 1, 255)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.BusinessFaxNumber) & "'"
                 End If
                 strFields = strFields & " ,Fax"
                 If oaiIW.thisContact.HomeFaxNumber <> "" Then
                     If oaiIW.thisContact.HomeFaxNumber.Length > 255 Then
-                        strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.HomeFaxNumber).Substring(0, 255)) & "'"
+                        strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.HomeFaxNumber), 1, 255)) & "'"
                     Else
                         strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.HomeFaxNumber) & "'"
                     End If
@@ -250,7 +253,7 @@ Partial Public Class frmContacts
                 End If
             ElseIf oaiIW.thisContact.HomeFaxNumber <> "" Then
                 If oaiIW.thisContact.HomeFaxNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.HomeFaxNumber).Substring(0, 255)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.HomeFaxNumber), 1, 255)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.HomeFaxNumber) & "'"
                 End If
@@ -263,7 +266,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.MobileTelephoneNumber <> "" Then
                 If oaiIW.thisContact.MobileTelephoneNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.MobileTelephoneNumber).Substring(0, 255)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.MobileTelephoneNumber), 1, 255)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.MobileTelephoneNumber) & "'"
                 End If
@@ -276,7 +279,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.HomeTelephoneNumber <> "" Then
                 If oaiIW.thisContact.HomeTelephoneNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.HomeTelephoneNumber).Substring(0, 255)) & "','בית'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.HomeTelephoneNumber), 1, 255)) & "','בית'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.HomeTelephoneNumber) & "','בית'"
                 End If
@@ -288,7 +291,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.Business2TelephoneNumber <> "" Then
                 If oaiIW.thisContact.Business2TelephoneNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Business2TelephoneNumber).Substring(0, 255)) & "','עבודה2'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Business2TelephoneNumber), 1, 255)) & "','עבודה2'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Business2TelephoneNumber) & "','עבודה2'"
                 End If
@@ -300,7 +303,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.Home2TelephoneNumber <> "" Then
                 If oaiIW.thisContact.Home2TelephoneNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Home2TelephoneNumber).Substring(0, 255)) & "','בית2'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Home2TelephoneNumber), 1, 255)) & "','בית2'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Home2TelephoneNumber) & "','בית2'"
                 End If
@@ -313,7 +316,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.OtherTelephoneNumber <> "" Then
                 If oaiIW.thisContact.OtherTelephoneNumber.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.OtherTelephoneNumber).Substring(0, 255)) & "','אחר'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.OtherTelephoneNumber), 1, 255)) & "','אחר'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.OtherTelephoneNumber) & "','אחר'"
                 End If
@@ -326,21 +329,21 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.Email1Address <> "" Then
                 If oaiIW.thisContact.Email1Address.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Email1Address).Substring(0, 255)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Email1Address), 1, 255)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Email1Address) & "'"
                 End If
                 strFields = strFields & " ,E_mail"
             ElseIf oaiIW.thisContact.Email2Address <> "" Then
                 If oaiIW.thisContact.Email2Address.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Email2Address).Substring(0, 255)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Email2Address), 1, 255)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Email2Address) & "'"
                 End If
                 strFields = strFields & " ,E_mail"
             ElseIf oaiIW.thisContact.Email3Address <> "" Then
                 If oaiIW.thisContact.Email3Address.Length > 255 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Email3Address).Substring(0, 255)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Email3Address), 1, 255)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Email3Address) & "'"
                 End If
@@ -733,6 +736,9 @@ Partial Public Class frmContacts
             If Filecmb.Text = "" Then
                 strFields = strFields & ", File_No_Phone, system_no, Att_No, type"
                 strValues = strValues & ",'9999999999999999999999999','" & oai.currSys & "', '999', 'kes'"
+            ElseIf Filecmb.SelectedIndex < 0 Or (tatcmb.Text <> "" And tatcmb.SelectedIndex < 0) Then
+                MsgBox("בחר תיק", MsgBoxStyle.Critical)
+                Exit Sub
             ElseIf tatcmb.Text = "" Then
                 strFields = strFields & ", File_No_Phone, system_no, Att_No, type"
                 strValues = strValues & ",'" & Filecmb.SelectedValue.ToString & "','" & oai.currSys & "', '999', 'kes'"
@@ -885,14 +891,14 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.BusinessFaxNumber <> "" Then
                 If oaiIW.thisContact.BusinessFaxNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.BusinessFaxNumber).Substring(0, 15)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.BusinessFaxNumber), 1, 15)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.BusinessFaxNumber) & "'"
                 End If
                 strFields = strFields & " ,Fax"
                 If oaiIW.thisContact.HomeFaxNumber <> "" Then
                     If oaiIW.thisContact.HomeFaxNumber.Length > 15 Then
-                        strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.HomeFaxNumber).Substring(0, 15)) & "'"
+                        strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.HomeFaxNumber), 1, 15)) & "'"
                     Else
                         strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.HomeFaxNumber) & "'"
                     End If
@@ -900,7 +906,7 @@ Partial Public Class frmContacts
                 End If
             ElseIf oaiIW.thisContact.HomeFaxNumber <> "" Then
                 If oaiIW.thisContact.HomeFaxNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.HomeFaxNumber).Substring(0, 15)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.HomeFaxNumber), 1, 15)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.HomeFaxNumber) & "'"
                 End If
@@ -912,7 +918,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.MobileTelephoneNumber <> "" Then
                 If oaiIW.thisContact.MobileTelephoneNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.MobileTelephoneNumber).Substring(0, 15)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.MobileTelephoneNumber), 1, 15)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.MobileTelephoneNumber) & "'"
                 End If
@@ -924,7 +930,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.HomeTelephoneNumber <> "" Then
                 If oaiIW.thisContact.HomeTelephoneNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.HomeTelephoneNumber).Substring(0, 15)) & "','בית'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.HomeTelephoneNumber), 1, 15)) & "','בית'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.HomeTelephoneNumber) & "','בית'"
                 End If
@@ -936,7 +942,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.Business2TelephoneNumber <> "" Then
                 If oaiIW.thisContact.Business2TelephoneNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Business2TelephoneNumber).Substring(0, 15)) & "','עבודה2'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Business2TelephoneNumber), 1, 15)) & "','עבודה2'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Business2TelephoneNumber) & "','עבודה2'"
                 End If
@@ -948,7 +954,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.Home2TelephoneNumber <> "" Then
                 If oaiIW.thisContact.Home2TelephoneNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Home2TelephoneNumber).Substring(0, 15)) & "','בית2'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Home2TelephoneNumber), 1, 15)) & "','בית2'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Home2TelephoneNumber) & "','בית2'"
                 End If
@@ -960,7 +966,7 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.OtherTelephoneNumber <> "" Then
                 If oaiIW.thisContact.OtherTelephoneNumber.Length > 15 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.OtherTelephoneNumber).Substring(0, 15)) & "','אחר'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.OtherTelephoneNumber), 1, 15)) & "','אחר'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.OtherTelephoneNumber) & "','אחר'"
                 End If
@@ -973,21 +979,21 @@ Partial Public Class frmContacts
         Try
             If oaiIW.thisContact.Email1Address <> "" Then
                 If oaiIW.thisContact.Email1Address.Length > 50 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Email1Address).Substring(0, 50)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Email1Address), 1, 50)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Email1Address) & "'"
                 End If
                 strFields = strFields & " ,E_mail"
             ElseIf oaiIW.thisContact.Email2Address <> "" Then
                 If oaiIW.thisContact.Email2Address.Length > 50 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Email2Address).Substring(0, 50)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Email2Address), 1, 50)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Email2Address) & "'"
                 End If
                 strFields = strFields & " ,E_mail"
             ElseIf oaiIW.thisContact.Email3Address <> "" Then
                 If oaiIW.thisContact.Email3Address.Length > 50 Then
-                    strValues = strValues & ",'" & F_QuotationMarks(Trim(oaiIW.thisContact.Email3Address).Substring(0, 50)) & "'"
+                    strValues = strValues & ",'" & F_QuotationMarks(Mid(Trim(oaiIW.thisContact.Email3Address), 1, 50)) & "'"
                 Else
                     strValues = strValues & ",'" & F_QuotationMarks(oaiIW.thisContact.Email3Address) & "'"
                 End If

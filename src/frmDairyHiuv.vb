@@ -248,9 +248,11 @@ Public Class frmDairyHiuv
             If accountRs.EOF = False Then
                 accountRs.MoveFirst()
                 i = 0
+                account_noIndex = 0
                 While accountRs.EOF = False
                     arrMehiron.Add(New ArrayRec5(accountRs.Fields("Description").Value.ToString, "", accountRs.Fields("Counter").Value.ToString, "", ""))
-                    ' Preselects the price list whose Counter equals Mehiron_B_M in oai.dcfn.
+                    ' Preselects the price list whose Counter equals Mehiron_B_M in oai.dcfn. With
+                    ' no match, the first price list is selected.
                     If accountRs.Fields("Counter").Value.ToString = oai.dcfn.Fields("Mehiron_B_M").Value.ToString Then
                         account_noIndex = i
                     End If
@@ -262,6 +264,7 @@ Public Class frmDairyHiuv
                 cmbMehiron.ValueMember = "v3"
                 cmbMehiron.SelectedIndex = account_noIndex
             End If
+            accountRs.Close()
         Catch ex As Exception
             MsgBox(ex.Message + " mehiron - frmDairyHiuv_Loadmyerr = " + myErr.ToString)
         End Try
@@ -532,9 +535,9 @@ Public Class frmDairyHiuv
         End If
         ' Drops the last two characters, leaving the rate: "350.0024" gives "350.00".
         unit_price = unitprice_and_price_type.Substring(0, Len(unitprice_and_price_type) - 2)
-        ' Cost is sminutes (the Amount_Total minutes) times the hourly rate over 60. 90 minutes at
+        ' Cost is the billed minutes (Amount_Pay) times the hourly rate over 60. 90 minutes at
         ' 350.00 gives 525.00.
-        Dim amount_pay_cost As String = Format(CDbl(sminutes) * CDbl(unit_price) / 60, "#########.00")
+        Dim amount_pay_cost As String = Format((CInt(Amount_Pay.CtlText.Substring(0, 2)) * 60 + CInt(Amount_Pay.CtlText.Substring(3, 2))) * CDbl(unit_price) / 60, "#########.00")
 
         Try
             rs.AddNew()
@@ -579,6 +582,7 @@ Public Class frmDairyHiuv
             rs = Nothing
         Catch ex As Exception
             MsgBox(Err.Description + " - save - update d - add new row")
+            Exit Sub
         End Try
         MsgBox("פעולה הסתיימה בהצלחה", MsgBoxStyle.OkOnly, "משפטית")
 

@@ -70,7 +70,7 @@ Public Class frmSync
 
         Try
             objNS = oai.oApp.GetNamespace("MAPI")
-            objFolder = objNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar)
+            objFolder = objNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderJournal)
             colJournal = objFolder.Items
         Catch ex As Exception
             ' After a failure here, colJournal stays Nothing or holds an earlier click's items, so

@@ -25,6 +25,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
     Public Enum OlDefaultFolders
         olFolderCalendar = 9
+        olFolderJournal = 11
     End Enum
 
     Public Enum OlInspectorClose

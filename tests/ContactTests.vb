@@ -60,7 +60,16 @@ Public Class ContactTests
         Using host As New AddInHost(TestData.Office)
             Save(host, New ContactItem)
             Save(host, Contact(), "")
-            Assert.Equal({"חסר שם", "בחר לקוח"}, host.Messages)
+            ' A file typed but not picked from the list.
+            Dim form As Form = host.Click(host.Open(Contact()).CommandBars, "MishSaveCont")
+            AddInHost.Find(Of RadioButton)(form, "RadioButton2").Checked = True
+            AddInHost.Enter(AddInHost.Find(Of ComboBox)(form, "Custcmb"), "כה")
+            Dim file As ComboBox = AddInHost.Find(Of ComboBox)(form, "Filecmb")
+            file.SelectedIndex = -1
+            file.Text = "חוזה"
+            AddInHost.Find(Of Button)(form, "btnSave").PerformClick()
+            AddInHost.Pump()
+            Assert.Equal({"חסר שם", "בחר לקוח", "בחר תיק"}, host.Messages)
             Assert.Empty(host.Rows(Columns))
         End Using
     End Sub

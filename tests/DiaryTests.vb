@@ -29,6 +29,27 @@ Public Class DiaryTests
     End Sub
 
     <Fact>
+    Public Sub TheChargeIsTheBilledTimeAtTheRateAndAFailedSaveIsNoSuccess()
+        Using host As New AddInHost(TestData.Office & PriceList & "UPDATE TPA020 SET Mehiron_B_M = '9';")
+            ' No price list is the default and the employee stands second: the first list is taken.
+            Dim form As Form = OpenBilling(host, 90)
+            Assert.Equal(0, AddInHost.Find(Of ComboBox)(form, "cmbMehiron").SelectedIndex)
+            Assert.Empty(host.Messages)
+            AddInHost.Find(Of AxMSMask.AxMaskEdBox)(form, "Amount_Pay").CtlText = "01:00"
+            Bill(form)
+            Assert.Equal({"01:30|01:00|90|60|350"}, host.Rows("SELECT Amount_Total, Amount_Pay, CalculatedTotal, CalculatedPay, PayMoney FROM Tlb018"))
+
+            host.Execute("CREATE TRIGGER full BEFORE INSERT ON Tlb018 BEGIN SELECT RAISE(ABORT, 'disk full'); END;")
+            form = OpenBilling(host, 90)
+            Bill(form)
+            Assert.Equal(2, host.Messages.Count)
+            Assert.Contains("disk full", host.Messages(1))
+            Assert.True(form.Visible)
+            Assert.Single(host.Rows("SELECT * FROM Tlb018"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HoursAreShownAndCheckedAsHoursAndMinutes()
         Using host As New AddInHost(TestData.Office & PriceList)
             Dim shown As New List(Of String)
