@@ -46,8 +46,8 @@ Public Class DataGridEnableBoolColumn
         Dim colNum As Integer = Me.DataGridTableStyle.GridColumnStyles.IndexOf(Me)
         Dim args As DataGridFormatCellEventArgs = Nothing
         Enabled = True
-        ' This runs each time a cell of this column is painted, so BoolValueChanged fires on
-        ' repaints as well as on edits.
+        ' This runs each time a cell of this column is painted; BoolValueChanged fires only when
+        ' the cell being edited is clicked.
         ManageBoolValueChanging(rowNum, colNum)
 
         args = New DataGridFormatCellEventArgs(rowNum, colNum, MyBase.GetColumnValueAtRow(source, rowNum))
@@ -76,6 +76,7 @@ Public Class DataGridEnableBoolColumn
             backBrush = New SolidBrush(Color.FromArgb(198, 238, 115))
         End If
         MyBase.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)
+        backBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -121,12 +122,13 @@ Public Class DataGridEnableBoolColumn
 
         Dim changedWithSpace As Boolean = (thisDataGrid.Focused AndAlso coordinate)
 
-        ' Each call flips saveValue and reports the flipped value, so successive paints report
-        ' alternating True and False values.
-        saveValue = Not saveValue
-        lockValue = False
-        Dim e As BoolValueChangedEventArgs = New BoolValueChangedEventArgs(rowNum, colNum, saveValue)
-        RaiseEvent BoolValueChanged(Me, e)
+        ' Only a click on the row being edited flips saveValue and reports the flipped value.
+        If Not lockValue AndAlso beingEdited AndAlso changedWithSpace AndAlso saveRow = rowNum Then
+            saveValue = Not saveValue
+            lockValue = False
+            Dim e As BoolValueChangedEventArgs = New BoolValueChangedEventArgs(rowNum, colNum, saveValue)
+            RaiseEvent BoolValueChanged(Me, e)
+        End If
         ' Column 0 toggles only when a caller has armed it with oldRow = 0 and currentRow = this
         ' row. Both are reset afterwards, so one arming gives exactly one toggle.
         If (oldRow = 0) And (currentRow = rowNum) Then

@@ -58,5 +58,6 @@ Public Class DataGridEnableTextBoxColumn
         End If
         ' backBrush is passed ByVal, so the replaced brush only affects this one paint.
         MyBase.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)
+        backBrush.Dispose()
     End Sub
 End Class

@@ -67,6 +67,8 @@ Public Class frmGlobMail
     Private WithEvents comboControl2 As ComboBox
     Private WithEvents comboControl3 As ComboBox
     Private WithEvents comboControl4 As ComboBox
+    ' True while the subject editor is bound and given its cell's text.
+    Private loadingSubject As Boolean
 
 
     ''' <summary>
@@ -428,8 +430,8 @@ Public Class frmGlobMail
 
             'test Custcmb, Filecmb and AccountCmb
             i = 7
-            ' Only mode 2 checks customer, file and employee.
-            If OperationType = 2 Then
+            ' Modes 2 and 5 check customer, file and employee.
+            If OperationType = 2 Or OperationType = 5 Then
                 If Custcmb.SelectedIndex = -1 Then
                     Message = "לא נבחר לקוח"
                     SetCheckMustFields = False
@@ -1110,6 +1112,7 @@ Public Class frmGlobMail
                     End If
                 ElseIf hitTestGrid.Column = 3 Then
                     comboControl3 = New ComboBox
+                    loadingSubject = True
                     With comboControl3
                         .Cursor = Cursors.Arrow
                         .DropDownStyle = ComboBoxStyle.DropDown
@@ -1125,6 +1128,8 @@ Public Class frmGlobMail
                             .DataSource = arrSubNos
                             .DisplayMember = "v1"
                             .ValueMember = "v3"
+                            ' Mono binds the list only with a binding context of its own.
+                            .BindingContext = Me.BindingContext
                         End If
                     End With
                     datagridtextBox3.TextBox.Controls.Add(comboControl3)
@@ -1135,6 +1140,7 @@ Public Class frmGlobMail
                     Else
                         comboControl3.Text = ""
                     End If
+                    loadingSubject = False
                 ElseIf hitTestGrid.Column = 4 Then
                     comboControl4 = New ComboBox
                     With comboControl4
@@ -1202,6 +1208,8 @@ Public Class frmGlobMail
     End Sub
 
     Private Sub comboControl3_SelectedIndexChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles comboControl3.SelectedIndexChanged
+        ' The selection that binding the editor makes is not the user's and leaves the row as it is.
+        If loadingSubject Then Exit Sub
         Try
             ' At this point the cell in column 3 still holds the old subject text. The code in
             ' column 7 and the sub-subject in column 4 are reset only when the picked text
@@ -1303,7 +1311,7 @@ Public Class frmGlobMail
 
 
                 ' Mail only: mode 2 checks the must fields plus customer, file and employee.
-                If SetCheckMustFields(2) = False Then Exit Sub
+                If SetCheckMustFields(2) = False Then Me.Cursor = oldCursor : Exit Sub
                 If oai.TatFlag Then
                     If tatcmb.SelectedIndex = -1 Then
                         DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
@@ -1317,7 +1325,7 @@ Public Class frmGlobMail
                 If ImportAttchBtn.Checked Then
                     ' Attachments only: must fields are checked per selected row, where a grid
                     ' value can stand in for the form value.
-                    If CheckMustFieldsGrid() = False Then Exit Sub
+                    If CheckMustFieldsGrid() = False Then Me.Cursor = oldCursor : Exit Sub
 
                     ' Grid row i belongs to attachment i + 1, and the grid was filled from
                     ' this same mail in dataLoad, so the two counts match. i + 1 is also
@@ -1398,8 +1406,8 @@ Public Class frmGlobMail
                     ' Both checks run: the form fields for the mail itself, and the per-row
                     ' rules for the attachments. Either failing stops the save before anything
                     ' is written.
-                    If SetCheckMustFields(2) = False Then Exit Sub
-                    If CheckMustFieldsGrid() = False Then Exit Sub
+                    If SetCheckMustFields(2) = False Then Me.Cursor = oldCursor : Exit Sub
+                    If CheckMustFieldsGrid() = False Then Me.Cursor = oldCursor : Exit Sub
 
                     If oai.TatFlag Then
                         If tatcmb.SelectedIndex = -1 Then
@@ -1501,9 +1509,9 @@ Public Class frmGlobMail
         Else
 
             ' Mode 5 leaves description and recipient unchecked, because each mail supplies
-            ' its own subject and sender below. It also checks neither customer, file nor
-            ' employee; only mode 2 does that.
-            If SetCheckMustFields(5) = False Then Exit Sub
+            ' its own subject and sender below. Like mode 2 it checks customer, file and
+            ' employee.
+            If SetCheckMustFields(5) = False Then Me.Cursor = oldCursor : Exit Sub
 
             ' The selection is read again at click time rather than reused from dataLoad. So
             ' the mails saved are those selected now, and items that are not mails are
@@ -1668,7 +1676,8 @@ Public Class frmGlobMail
 
     Private Sub Subjectcmb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Subjectcmb.GotFocus
         Try
-            If RsSubjNos.EOF = False Then
+            If RsSubjNos.EOF = False And Subjectcmb.Items.Count = 0 Then
+                arrSubNos = New ArrayList
                 RsSubjNos.MoveFirst()
                 While RsSubjNos.EOF = False
                     arrSubNos.Add(New Global.TorreVia.ArrayRec5(RsSubjNos.Fields("Description").Value.ToString, "", RsSubjNos.Fields("TableCode").Value.ToString, "", ""))

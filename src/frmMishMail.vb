@@ -67,6 +67,8 @@ Public Class frmMishMail
     Private WithEvents comboControl2 As System.Windows.Forms.ComboBox
     Private WithEvents comboControl3 As System.Windows.Forms.ComboBox
     Private WithEvents comboControl4 As System.Windows.Forms.ComboBox
+    ' True while the subject editor is bound and given its cell's text.
+    Private loadingSubject As Boolean
 
     Private WithEvents txtBoxCntrl1 As New TextBox
     Private WithEvents txtBoxCntrl5 As New TextBox
@@ -544,6 +546,7 @@ Public Class frmMishMail
                     End If
                 End If
             Catch exp As Exception
+                MsgBox(exp.Message & " -  oai - Filecmb_KeyDown")
             End Try
             Try
                 If fileRs.EOF = False Then
@@ -895,6 +898,7 @@ Public Class frmMishMail
                     End If
                 ElseIf hitTestGrid.Column = 3 Then
                     comboControl3 = New System.Windows.Forms.ComboBox
+                    loadingSubject = True
                     comboControl3.Cursor = System.Windows.Forms.Cursors.Arrow
                     comboControl3.DropDownStyle = ComboBoxStyle.DropDown
                     comboControl3.Dock = DockStyle.Fill
@@ -909,6 +913,8 @@ Public Class frmMishMail
                         comboControl3.DataSource = arrSubNos
                         comboControl3.DisplayMember = "v1"
                         comboControl3.ValueMember = "v3"
+                        ' Mono binds the list only with a binding context of its own.
+                        comboControl3.BindingContext = Me.BindingContext
                     End If
                     datagridtextBox3.TextBox.Controls.Add(comboControl3)
                     comboControl3.BringToFront()
@@ -918,6 +924,7 @@ Public Class frmMishMail
                     Else
                         comboControl3.Text = ""
                     End If
+                    loadingSubject = False
                 ElseIf hitTestGrid.Column = 4 Then
                     comboControl4 = New System.Windows.Forms.ComboBox
                     comboControl4.Cursor = System.Windows.Forms.Cursors.Arrow
@@ -975,6 +982,8 @@ Public Class frmMishMail
     End Sub
 
     Private Sub comboControl3_SelectedIndexChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles comboControl3.SelectedIndexChanged
+        ' The selection that binding the editor makes is not the user's and leaves the row as it is.
+        If loadingSubject Then Exit Sub
         Try
             If comboControl3.SelectedIndex > -1 Then
                 ' A new subject stores its TableCode in column 7 and clears the sub-subject, which
@@ -1301,7 +1310,7 @@ Public Class frmMishMail
 
     Private Sub DocTypecmb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles DocTypecmb.GotFocus
         Try
-            If RsType.EOF = False Then
+            If RsType.EOF = False And Me.DocTypecmb.Items.Count = 0 Then
                 RsType.MoveFirst()
                 While RsType.EOF = False
                     Me.DocTypecmb.Items.Add(RsType.Fields("Description").Value.ToString())
@@ -1316,7 +1325,8 @@ Public Class frmMishMail
 
     Private Sub Subjectcmb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Subjectcmb.GotFocus
         Try
-            If RsSubjNos.EOF = False Then
+            If RsSubjNos.EOF = False And Me.Subjectcmb.Items.Count = 0 Then
+                arrSubNos = New ArrayList
                 RsSubjNos.MoveFirst()
                 While RsSubjNos.EOF = False
                     arrSubNos.Add(New ArrayRec5(RsSubjNos.Fields("Description").Value.ToString(), "", RsSubjNos.Fields("TableCode").Value.ToString(), "", ""))

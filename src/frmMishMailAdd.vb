@@ -279,6 +279,7 @@ Public Class frmMishMailAdd
 
                     End If
                 Catch ex As Exception
+                    MsgBox(ex.Message & " -  oai - Filecmb_KeyDown")
                 End Try
                 Try
                     If fileRs.EOF = False Then
@@ -645,6 +646,7 @@ Public Class frmMishMailAdd
         ' The grid is emptied before the query, so a failing query leaves no rows from the
         ' previous file.
         dataTable.Clear()
+        numOfRowInGrid = 0
         Dim strFileName As String
 
 
@@ -668,6 +670,8 @@ Public Class frmMishMailAdd
             rowCount = 0
             Do While docRs.EOF = False
                 k = 7
+                ' A path that fails to build stays empty rather than the previous row's.
+                strFileName = ""
                 ' Rows marked "P" use Location as the whole file path, with no Doc_No or extension
                 ' added. When New020_3 is "1", win4groupdir is put in front.
                 If nz(docRs.Fields("InsSimuchin").Value.ToString, "") = "P" Then
@@ -709,7 +713,7 @@ Public Class frmMishMailAdd
                             ' of win4groupdir plus a colon. Example: win4groupdir "X:\data",
                             ' Location "1234567\Cases\12", Doc_No "55", extantion "doc" gives
                             ' "X:\Cases\12\55.doc". A Location shorter than 7 characters makes
-                            ' Substring throw.
+                            ' Substring throw, and the row is listed with no path.
                             strFileName = oai.win4groupdir.Substring(0, 1) & ":" & nz(docRs.Fields("Location").Value.ToString, "").Substring(7, nz(docRs.Fields("Location").Value.ToString, "").Length - 7) & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                             k = 23
                         Else
@@ -765,8 +769,9 @@ Public Class frmMishMailAdd
         Exit Sub
 L0:
         ' Resume Next continues with the statement after the one that failed, so the rest of the
-        ' rows are still loaded.
+        ' rows are still loaded. A query that failed to open has no rows to go on with.
         MsgBox(Err.Description & ": k = " & k)
+        If k <= 3 Then Exit Sub
         Resume Next
     End Sub
 
@@ -1044,7 +1049,7 @@ L0:
         Try
             ' The cursor is moved back to the first record so the next focus can read the list
             ' again.
-            If RsType.EOF = False Then
+            If RsType.EOF = False And DocTypecmb.Items.Count = 0 Then
                 RsType.MoveFirst()
                 Do While RsType.EOF = False
                     DocTypecmb.Items.Add(RsType.Fields("Description").Value.ToString)
@@ -1080,7 +1085,8 @@ L0:
 
     Private Sub Subjectcmb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Subjectcmb.GotFocus
         Try
-            If RsSubjNos.EOF = False Then
+            If RsSubjNos.EOF = False And Subjectcmb.Items.Count = 0 Then
+                arrSubNos = New ArrayList
                 RsSubjNos.MoveFirst()
                 Do While RsSubjNos.EOF = False
                     arrSubNos.Add(New ArrayRec5(RsSubjNos.Fields("Description").Value.ToString, "", RsSubjNos.Fields("TableCode").Value.ToString, "", ""))
@@ -1108,6 +1114,7 @@ L0:
         Dim frstRow As Boolean = True
 
         dataTable.Clear()
+        numOfRowInGrid = 0
         Dim strFileName As String
 
         On Error GoTo L0
@@ -1146,9 +1153,10 @@ L0:
                 sql = sql & " and Doc_Date >=  CAST('" & Format(New Date(CInt(Me.Date_from.CtlText.Substring(6, 4)), _
                     CInt(Me.Date_from.CtlText.Substring(3, 2)), CInt(Me.Date_from.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "'  AS smalldatetime) "
             Else
-                ' For the other connection type, the masked text goes into a #...# date literal
-                ' exactly as typed.
-                sql = sql & " and Doc_Date >= #" & Me.Date_from.CtlText.ToString() & "#"
+                ' For the other connection type, the same date goes into a #MM/dd/yyyy# literal,
+                ' which Jet reads month first.
+                sql = sql & " and Doc_Date >= #" & Format(New Date(CInt(Me.Date_from.CtlText.Substring(6, 4)), _
+                    CInt(Me.Date_from.CtlText.Substring(3, 2)), CInt(Me.Date_from.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "#"
             End If
         End If
         If IsDate(Me.Date_to.CtlText.ToString()) Then
@@ -1156,7 +1164,8 @@ L0:
                 sql = sql & " and Doc_Date <= CAST('" & Format(New Date(CInt(Me.Date_to.CtlText.Substring(6, 4)), _
                     CInt(Me.Date_to.CtlText.Substring(3, 2)), CInt(Me.Date_to.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "'  AS smalldatetime) "
             Else
-                sql = sql & " and Doc_Date <= #" & Me.Date_to.CtlText.ToString() & "#"
+                sql = sql & " and Doc_Date <= #" & Format(New Date(CInt(Me.Date_to.CtlText.Substring(6, 4)), _
+                    CInt(Me.Date_to.CtlText.Substring(3, 2)), CInt(Me.Date_to.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "#"
             End If
         End If
         ' The system filter is always applied last, followed by the sort.
@@ -1169,9 +1178,13 @@ L0:
             rowCount = 0
             Do While docRs.EOF = False
                 If nz(docRs.Fields("InsSimuchin").Value.ToString, "") = "P" Then
-                    ' Here a "P" row's path is Location, then Simuchin, then extantion, with no
-                    ' win4groupdir prefix.
-                    strFileName = nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Simuchin").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
+                    ' As in setDocsList, a "P" row's path is Location, with win4groupdir in front
+                    ' when New020_3 is "1".
+                    If CType(oai.dcfn.Fields("New020_3").Value.ToString, String) = "1" Then
+                        strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "")
+                    Else
+                        strFileName = nz(docRs.Fields("Location").Value.ToString, "")
+                    End If
                 ElseIf CType(oai.dcfn.Fields("New020_3").Value.ToString, String) = "1" Then
                     If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
                         strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
@@ -1211,10 +1224,14 @@ L0:
                 docRs.MoveNext()
             Loop
             numOfRowInGrid = rowCount
-            docRs.Close()
-            docRs = Nothing
         End If
+        docRs.Close()
+        docRs = Nothing
+        Exit Sub
 L0:
+        ' The rows listed before the error can still be attached.
+        numOfRowInGrid = rowCount
+        MsgBox(Err.Description & " - Button4_Click")
     End Sub
     ''' <summary>
     ''' Removes / \ : * ? " &lt; &gt; from s and keeps every other character in order. An empty s

@@ -3,8 +3,9 @@
 ' is the one the connection string's Data Source names. Recordsets load their rows, scroll, expose
 ' Fields by name and index, take AddNew, field writes and Update (an INSERT or UPDATE on the table
 ' the SELECT reads) and Close. Errors surface as ADO's do, as a COMException with HRESULT
-' -2147467259. What Jet accepted and SQLite does not is translated here: #dd/MM/yyyy# literals in
-' SQL text, and text (or a Date) written into a date column, which is stored as yyyy-MM-dd.
+' -2147467259. What Jet accepted and SQLite does not is translated here: #MM/dd/yyyy# literals in
+' SQL text (month first, as Jet reads them, and day first when the first number is no month), and
+' text (or a Date) written into a date column, which is stored as yyyy-MM-dd.
 Imports System.Data.Common
 Imports System.Globalization
 Imports System.Runtime.InteropServices
@@ -100,13 +101,13 @@ Namespace ADODB
             End Using
         End Function
 
-        ''' <summary>A command on the open connection, with Jet's #dd/MM/yyyy# literals made into
+        ''' <summary>A command on the open connection, with Jet's #MM/dd/yyyy# literals made into
         ''' SQLite dates and the values bound as @p0, @p1, ... or to the ? marks in order.</summary>
         Friend Function NewCommand(ByVal sql As String, ByVal values As List(Of Object)) As DbCommand
             If db Is Nothing Then Throw Fail("Operation is not allowed when the object is closed.")
             Dim cmd As DbCommand = db.CreateCommand()
             cmd.CommandText = Regex.Replace(sql, "#(\d{1,2}/\d{1,2}/\d{4})#",
-                Function(m) "'" & Date.ParseExact(m.Groups(1).Value, "d/M/yyyy", CultureInfo.InvariantCulture).ToString("yyyy-MM-dd") & "'")
+                Function(m) "'" & Date.ParseExact(m.Groups(1).Value, {"M/d/yyyy", "d/M/yyyy"}, CultureInfo.InvariantCulture, DateTimeStyles.None).ToString("yyyy-MM-dd") & "'")
             For i As Integer = 0 To values.Count - 1
                 Dim p As DbParameter = cmd.CreateParameter()
                 If sql.Contains("@p" & i) Then p.ParameterName = "@p" & i

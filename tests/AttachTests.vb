@@ -49,6 +49,8 @@ Public Class AttachTests
 
             Dim types As ComboBox = AddInHost.Find(Of ComboBox)(form, "DocTypecmb")
             AddInHost.Raise(types, "OnGotFocus", EventArgs.Empty)
+            AddInHost.Raise(types, "OnGotFocus", EventArgs.Empty)
+            Assert.Equal({"כתב תביעה", "מכתב"}, AddInHost.Items(types))
             types.SelectedIndex = types.FindStringExact("מכתב")
             search.PerformClick()
             Assert.Equal({"מכתב ללקוח"}, found())
@@ -67,6 +69,49 @@ Public Class AttachTests
             search.PerformClick()
             Assert.Empty(found())
             Assert.Empty(host.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFileWithoutDocumentsLeavesNothingToAttach()
+        Using host As New AddInHost(TestData.Office & "UPDATE TLA011_File SET Closed = 0;")
+            host.Execute(StoredDocuments(host))
+            Dim mail As New MailItem
+            Dim form As Form = host.Click(host.Open(mail).CommandBars, "MishMailAdd")
+            AddInHost.Enter(AddInHost.Find(Of ComboBox)(form, "Custcmb"), "כה")
+            Dim file As ComboBox = AddInHost.Find(Of ComboBox)(form, "Filecmb")
+            file.SelectedIndex = file.FindString("תביעה")
+            Dim grid As DataGrid = AddInHost.Find(Of DataGrid)(form, "dgDocs")
+            grid(0, 0) = True
+            file.SelectedIndex = file.FindString("חוזה")
+            Assert.Equal(0, CType(grid.DataSource, DataTable).Rows.Count)
+            AddInHost.Find(Of Button)(form, "Button2").PerformClick()
+            AddInHost.Pump()
+            Assert.Empty(host.Messages)
+            Assert.Equal(0, mail.Attachments.Count)
+            Assert.False(form.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheListAndTheSearchGiveEachRowItsOwnPath()
+        Using host As New AddInHost(TestData.Office & "UPDATE TPA020 SET Office_Name = 'ב. פלוני ואלמוני';", "win4groupdir=Z")
+            Dim stored As String = Path.Combine(host.Folder, "stored.pdf")
+            host.Execute("INSERT INTO TLB035_Word_doc (System_No, Account_No_001, File_No, Doc_No, VersionNo, Doc_Date, Doc_Description, Location, Simuchin, extantion, InsSimuchin) VALUES " &
+                "('00001', '0000000000000123', '0000000000000000000000077', '0000003', 0, '2024-05-01', 'stored', '" & stored & "', '123\77\3', 'pdf', 'P'), " &
+                "('00001', '0000000000000123', '0000000000000000000000077', '0000002', 0, '2024-04-10', 'long', '1234567/docs', '', 'doc', ''), " &
+                "('00001', '0000000000000123', '0000000000000000000000077', '0000001', 0, '2024-03-01', 'short', 'abc', '', 'pdf', '');")
+            Dim form As Form = host.Click(host.Open(New MailItem).CommandBars, "MishMailAdd")
+            AddInHost.Enter(AddInHost.Find(Of ComboBox)(form, "Custcmb"), "כה")
+            AddInHost.Raise(AddInHost.Find(Of ComboBox)(form, "Filecmb"), "OnClick", EventArgs.Empty)
+            Dim rows As DataTable = CType(AddInHost.Find(Of DataGrid)(form, "dgDocs").DataSource, DataTable)
+            Dim paths As Func(Of String()) = Function() rows.Rows.Cast(Of DataRow)().Select(Function(r) r(9).ToString()).ToArray()
+            ' A location too short for this office's drive rewrite is reported and gets no path.
+            Assert.Equal({stored, "Z:/docs\0000002.doc", ""}, paths())
+            Assert.Single(host.Messages)
+            AddInHost.Find(Of Button)(form, "Button4").PerformClick()
+            Assert.Equal({stored, "Z:/docs\0000002.doc"}, paths())
+            Assert.Equal(2, host.Messages.Count)
         End Using
     End Sub
 End Class

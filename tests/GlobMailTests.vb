@@ -27,6 +27,22 @@ Public Class GlobMailTests
     End Sub
 
     <Fact>
+    Public Sub SeveralMailsNeedAFile()
+        Using host As New AddInHost(TestData.Office)
+            Dim first As New MailItem With {.Subject = "א"}
+            host.Explorer.Selection.Add(first)
+            host.Explorer.Selection.Add(New MailItem With {.Subject = "ב"})
+            Dim form As Form = host.Click(host.Explorer.CommandBars, "chosesys")
+            AddInHost.Find(Of Button)(form, "Button1").PerformClick()
+            AddInHost.Pump()
+            Assert.Equal({"לא נבחר תיק"}, host.Messages)
+            Assert.Empty(host.Rows("SELECT * FROM TLB035_Word_doc"))
+            Assert.Equal("א", first.Subject)
+            Assert.True(form.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WithNoMailSelectedTheFormSaysSoAndCloses()
         Using host As New AddInHost(TestData.Office)
             host.Explorer.Selection.Add(New ContactItem With {.FullName = "x"})

@@ -54,6 +54,27 @@ Public Class SaveMailTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClickingASubjectCellKeepsItsSubject()
+        Using host As New AddInHost(TestData.Office)
+            Dim mail As MailItem = Nothing
+            Dim form As Form = OpenSaveWindow(host, mail)
+            AddInHost.Enter(AddInHost.Find(Of ComboBox)(form, "Custcmb"), "כה")
+            AddInHost.Find(Of RadioButton)(form, "ImportAttchBtn").Checked = True
+            Dim grid As DataGrid = AddInHost.Find(Of DataGrid)(form, "AttchDataGrid")
+            grid(0, 0) = True
+            grid(0, 3) = "התכתבות "
+            grid(0, 7) = "01"
+            grid(0, 4) = "לקוח"
+            Dim cell As Drawing.Rectangle = grid.GetCellBounds(0, 3)
+            AddInHost.Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + 5, 0))
+            Assert.Equal("התכתבות |01|לקוח", grid(0, 3).ToString() & "|" & grid(0, 7).ToString() & "|" & grid(0, 4).ToString())
+            AddInHost.Find(Of Button)(form, "Button1").PerformClick()
+            AddInHost.Pump()
+            Assert.Equal({"התכתבות |לקוח"}, host.Rows("SELECT DoC_Subject, DocSubsubject FROM TLB035_Word_doc"))
+        End Using
+    End Sub
+
     Private Const Documents As String = "INSERT INTO TLB035_Word_doc (System_No, Account_No_001, File_No, Doc_No) VALUES " &
         "('00001', '0000000000000123', '0000000000000000000000077', '0000004'), ('00001', '0000000000000123', '0000000000000000000000078', '0000007'), " &
         "('00001', '0000000000000456', '0000000000000000000000090', '0000009');"
