@@ -508,6 +508,8 @@ Public Class frmDairyHiuv
         ' hour Format gives ".75", which is padded to "00.75". Ten hours or more already has five
         ' characters. Any other length aborts the save.
         Dim minutes As Integer = CInt(Amount_Total.CtlText.Substring(0, 2)) * 60 + CInt(Amount_Total.CtlText.Substring(3, 2))
+        ' Billed minutes come from Amount_Pay: "01:15" gives 75.
+        Dim payMinutes As Integer = CInt(Amount_Pay.CtlText.Substring(0, 2)) * 60 + CInt(Amount_Pay.CtlText.Substring(3, 2))
         Dim sminutes As String = minutes.ToString
         Dim shours As String = Format(CDbl(sminutes) / 60, ".00")
         If Len(shours) = 3 Then
@@ -537,7 +539,7 @@ Public Class frmDairyHiuv
         unit_price = unitprice_and_price_type.Substring(0, Len(unitprice_and_price_type) - 2)
         ' Cost is the billed minutes (Amount_Pay) times the hourly rate over 60. 90 minutes at
         ' 350.00 gives 525.00.
-        Dim amount_pay_cost As String = Format((CInt(Amount_Pay.CtlText.Substring(0, 2)) * 60 + CInt(Amount_Pay.CtlText.Substring(3, 2))) * CDbl(unit_price) / 60, "#########.00")
+        Dim amount_pay_cost As String = Format(payMinutes * CDbl(unit_price) / 60, "#########.00")
 
         Try
             rs.AddNew()
@@ -568,8 +570,7 @@ Public Class frmDairyHiuv
             End If
             rs.Fields("Dayofweek").Value = dayofweek
             rs.Fields("CalculatedTotal").Value = sminutes
-            ' Billed minutes come from Amount_Pay: "01:15" gives 75.
-            rs.Fields("CalculatedPay").Value = (CInt(Amount_Pay.CtlText.Substring(0, 2)) * 60 + CInt(Amount_Pay.CtlText.Substring(3, 2))).ToString
+            rs.Fields("CalculatedPay").Value = payMinutes.ToString
             rs.Fields("PayMoney").Value = amount_pay_cost
             rs.Fields("incmaam").Value = "1"
             rs.Fields("Price_Type").Value = price_type

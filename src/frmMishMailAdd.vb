@@ -1146,26 +1146,24 @@ L0:
         End If
 
         If IsDate(Me.Date_from.CtlText.ToString()) Then
+            ' The mask text is taken as dd/MM/yyyy (day at position 0, month at 3, year at 6) and
+            ' rebuilt as MM/dd/yyyy: inside a CAST to smalldatetime for the ODBC connection, and
+            ' otherwise in a #...# literal, which Jet reads month first.
+            Dim dateFrom As String = Format(New Date(CInt(Me.Date_from.CtlText.Substring(6, 4)), _
+                CInt(Me.Date_from.CtlText.Substring(3, 2)), CInt(Me.Date_from.CtlText.Substring(0, 2))), "MM/dd/yyyy")
             If oai.codbc Then
-                ' The mask text is taken as dd/MM/yyyy (day at position 0, month at 3, year at 6).
-                ' It is rebuilt as MM/dd/yyyy inside a CAST to smalldatetime for the ODBC
-                ' connection.
-                sql = sql & " and Doc_Date >=  CAST('" & Format(New Date(CInt(Me.Date_from.CtlText.Substring(6, 4)), _
-                    CInt(Me.Date_from.CtlText.Substring(3, 2)), CInt(Me.Date_from.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "'  AS smalldatetime) "
+                sql = sql & " and Doc_Date >=  CAST('" & dateFrom & "'  AS smalldatetime) "
             Else
-                ' For the other connection type, the same date goes into a #MM/dd/yyyy# literal,
-                ' which Jet reads month first.
-                sql = sql & " and Doc_Date >= #" & Format(New Date(CInt(Me.Date_from.CtlText.Substring(6, 4)), _
-                    CInt(Me.Date_from.CtlText.Substring(3, 2)), CInt(Me.Date_from.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "#"
+                sql = sql & " and Doc_Date >= #" & dateFrom & "#"
             End If
         End If
         If IsDate(Me.Date_to.CtlText.ToString()) Then
+            Dim dateTo As String = Format(New Date(CInt(Me.Date_to.CtlText.Substring(6, 4)), _
+                CInt(Me.Date_to.CtlText.Substring(3, 2)), CInt(Me.Date_to.CtlText.Substring(0, 2))), "MM/dd/yyyy")
             If oai.codbc Then
-                sql = sql & " and Doc_Date <= CAST('" & Format(New Date(CInt(Me.Date_to.CtlText.Substring(6, 4)), _
-                    CInt(Me.Date_to.CtlText.Substring(3, 2)), CInt(Me.Date_to.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "'  AS smalldatetime) "
+                sql = sql & " and Doc_Date <= CAST('" & dateTo & "'  AS smalldatetime) "
             Else
-                sql = sql & " and Doc_Date <= #" & Format(New Date(CInt(Me.Date_to.CtlText.Substring(6, 4)), _
-                    CInt(Me.Date_to.CtlText.Substring(3, 2)), CInt(Me.Date_to.CtlText.Substring(0, 2))), "MM/dd/yyyy") & "#"
+                sql = sql & " and Doc_Date <= #" & dateTo & "#"
             End If
         End If
         ' The system filter is always applied last, followed by the sort.
