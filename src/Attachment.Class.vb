@@ -19,7 +19,7 @@ Public Class AttachmentWrapperCollection
             Dictionary.Item(theKey) = Value
         End Set
     End Property
-    ReadOnly Property keys() As System.Collections.ICollection
+    ReadOnly Property Values() As System.Collections.ICollection
         Get
             Return Dictionary.Values
         End Get
@@ -54,7 +54,7 @@ Public Class AttachmentWrapper
     ''' </summary>
     Public Property AttachmentItem() As Microsoft.Office.Interop.Outlook.Attachment
         Get
-            Return (thisAttch)
+            Return thisAttch
         End Get
         Set(ByVal Value As Microsoft.Office.Interop.Outlook.Attachment)
             thisAttch = Value
@@ -64,7 +64,7 @@ Public Class AttachmentWrapper
 
     Public Property Attachment() As Microsoft.Office.Interop.Outlook.Attachment
         Get
-            Return (thisAttch)
+            Return thisAttch
         End Get
         Set(ByVal Value As Microsoft.Office.Interop.Outlook.Attachment)
             thisAttch = Value
@@ -77,7 +77,7 @@ Public Class AttachmentWrapper
     ''' </summary>
     Public Property Key() As Long
         Get
-            Return (intID)
+            Return intID
         End Get
         Set(ByVal Value As Long)
             intID = Value
@@ -123,21 +123,21 @@ Public Class AttachmentWrapper
     ''' every runtime reference, so any later use of that object from .NET throws. Nothing returns
     ''' at once.
     ''' </summary>
-    Private Sub DisposeObject(ByVal obj As Object)
+    Private Sub DisposeObject(ByVal comObj As Object)
         Try
-            If IsNothing(obj) Then Exit Sub
+            If IsNothing(comObj) Then Exit Sub
 
             Dim releaseCount As Integer
-            releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
+            releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(comObj)
             While releaseCount > 0
-                releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
+                releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(comObj)
             End While
-            ' obj is ByVal, so this only clears the local copy. The caller's variable still holds
+            ' comObj is ByVal, so this only clears the local copy. The caller's variable still holds
             ' the reference.
-            obj = Nothing
+            comObj = Nothing
         Catch ex As SystemException
         Finally
-            obj = Nothing
+            comObj = Nothing
         End Try
     End Sub
 End Class

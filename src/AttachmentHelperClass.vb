@@ -15,19 +15,19 @@ Public Class AttachmentHelperClass
 
     Function AddAttch(ByVal Attachment As Microsoft.Office.Interop.Outlook.Attachment) As String
         Dim attWrap As AttachmentWrapper = New AttachmentWrapper
-        Dim tmpName As String
+        Dim keyStr As String
         Try
             attWrap.Attachment = Attachment
             attWrap.oai = oai
             attWrap.AttachmentItem = Attachment
             Dim obj As Object = Nothing
             attWrap.Key = intID
-            tmpName = CStr(intID)
+            keyStr = CStr(intID)
             ' Writing through the indexer replaces any entry with the same key instead of
             ' throwing.
-            AttachmentList.item(tmpName) = attWrap
+            AttachmentList.item(keyStr) = attWrap
 
-            AddAttch = tmpName
+            AddAttch = keyStr
             ' If the store throws, execution skips this line, so intID does not advance and the
             ' function returns Nothing.
             intID = intID + 1
@@ -47,7 +47,7 @@ Public Class AttachmentHelperClass
 
         TestAttch = AttachmentList.item(CStr(intID))
         If TestAttch Is attchWrap Then
-            AttachmentList.Remove((CStr(intID)))
+            AttachmentList.Remove(CStr(intID))
         Else
             Err.Raise(1, , "Unexpected Error in KillInsp")
         End If

@@ -68,14 +68,14 @@ Public Class Connect
         addInInstance = addInInst
         Try
             'FIRST SECTION GETS THE ADD-IN'S ProgID NAME
-            Dim addin1AsAddIn As Object
+            Dim objProgId As Object
             Dim t As Type
             t = addInInst.GetType
             ' addInInst is typed Object, so ProgID is read by late binding, as an instance member.
             ' The value is needed as the key into COMAddIns.
-            addin1AsAddIn = t.InvokeMember("ProgID", System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.GetProperty, Nothing, addInInst, Nothing)
+            objProgId = t.InvokeMember("ProgID", System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.GetProperty, Nothing, addInInst, Nothing)
             Dim strAddinProgId As String
-            strAddinProgId = CType(addin1AsAddIn, String)
+            strAddinProgId = CType(objProgId, String)
             outApp = CType(application, Microsoft.Office.Interop.Outlook.Application)
 
             'Outlook is not running, so do not load otherwise it will open

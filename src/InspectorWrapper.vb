@@ -594,12 +594,12 @@ Public Class InspectorWrapper
             Count = 3 'Debug Count
             ' Single quotes in currSys are doubled so the value stays a single SQL string literal.
             ' For example, O'Hara becomes 'O''Hara'.
-            Dim LoadElder As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
+            Dim strSql As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
 
             Count = 4
             ' ADODB cursor type 0 is forward-only and lock type 1 is read-only. The row is only
             ' read.
-            oai.dcfn.Open(LoadElder, oai.oleDbConn, 0, 1)
+            oai.dcfn.Open(strSql, oai.oleDbConn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
             Count = 5
 
         Catch ex As SystemException
@@ -636,11 +636,11 @@ Public Class InspectorWrapper
         Try
             Me.oai.openConnection()
 
-            Dim LoadElder As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
+            Dim strSql As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
 
             ' Any error while opening the connection or the query is swallowed here. The
             ' connection state check below decides whether the form opens.
-            oai.dcfn.Open(LoadElder, oai.oleDbConn, 0, 1)
+            oai.dcfn.Open(strSql, oai.oleDbConn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
 
         Catch ex As SystemException
         End Try
@@ -667,9 +667,9 @@ Public Class InspectorWrapper
         Try
             Me.oai.openConnection()
 
-            Dim LoadElder As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
+            Dim strSql As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
 
-            oai.dcfn.Open(LoadElder, oai.oleDbConn, 0, 1)
+            oai.dcfn.Open(strSql, oai.oleDbConn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
 
         Catch ex As SystemException
         End Try
@@ -692,20 +692,20 @@ Public Class InspectorWrapper
 
     Private Sub CbbMishDairyHiuv_click(ByVal Ctrl As CommandBarButton, _
        ByRef CancelDefault As Boolean) Handles CbbMishDairyHiuv.Click
-        Dim fcn As New frmDairyHiuv()
+        Dim fDairyHiuv As New frmDairyHiuv()
         Try
             Me.oai.openConnection()
 
-            Dim LoadElder As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
+            Dim strSql As String = "SELECT * from TPA020 where TPA020.ID = '" + Replace(Me.oai.currSys, "'", "''") + "'"
 
-            oai.dcfn.Open(LoadElder, oai.oleDbConn, 0, 1)
+            oai.dcfn.Open(strSql, oai.oleDbConn, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
 
         Catch ex As SystemException
         End Try
 
         If oai.oleDbConn.State = ConnectionState.Open Then
             Try
-                With fcn
+                With fDairyHiuv
                     .oai = Me.oai
                     .oaiIW = Me
                     .Show()

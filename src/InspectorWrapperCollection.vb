@@ -24,9 +24,9 @@ Public Class InspectorWrapperCollection
     End Property
 
     ' Returns the stored wrappers.
-    Public ReadOnly Property keys() As System.Collections.ICollection
+    Public ReadOnly Property Values() As System.Collections.ICollection
         Get
-            Return (Dictionary.Values)
+            Return Dictionary.Values
         End Get
     End Property
 

@@ -111,7 +111,7 @@ Public Class OutAddIn
     Friend Sub showForm(ByVal form As System.Windows.Forms.Form)
         Try
             openConnection()
-            dcfn.Open(NewCommand("SELECT * FROM TPA020 WHERE TPA020.ID = ?", New Object() {currSys}), , 0, 1)
+            dcfn.Open(NewCommand("SELECT * FROM TPA020 WHERE TPA020.ID = ?", New Object() {currSys}), , ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockReadOnly)
         Catch ex As SystemException
         End Try
 
@@ -147,11 +147,11 @@ Public Class OutAddIn
     ''' <summary>
     ''' The lookups behind the forms' lists. controlName names the list and mode how it is
     ''' searched: odd modes search and sort by name, even modes by number. text is what was typed
-    ''' (empty lists all), param1 and param2 the customer or file it belongs to, and flag
+    ''' (empty lists all), param1 and param2 the customer or file it belongs to, and includeClosed
     ''' ("including closed files") lets closed files in. Each call returns a new, open, scrollable
     ''' recordset; those the caller adds rows to are updatable.
     ''' </summary>
-    Public Function GetRecordsetToForm(ByVal text As String, ByVal controlName As String, ByVal mode As Integer, ByVal param1 As String, ByVal param2 As String, ByVal flag As Boolean) As ADODB.Recordset
+    Public Function GetRecordsetToForm(ByVal text As String, ByVal controlName As String, ByVal mode As Integer, ByVal param1 As String, ByVal param2 As String, ByVal includeClosed As Boolean) As ADODB.Recordset
         Dim rs As New ADODB.Recordset
         Dim sql As String
         Dim values As New ArrayList
@@ -205,7 +205,7 @@ Public Class OutAddIn
                     sql = sql & IIf(mode Mod 2 = 1, " AND Description LIKE ?", " AND FrmtFileNo LIKE ?")
                     values.Add(text & "%")
                 End If
-                If Not flag Then
+                If Not includeClosed Then
                     sql = sql & " AND IFNULL(Closed, 0) = 0"
                 End If
                 sql = sql & IIf(mode Mod 2 = 1, " ORDER BY Description", " ORDER BY FrmtFileNo")
