@@ -43,8 +43,8 @@ Public Class MishDocData
         Dim runSql, sPath, MyName As String
         Dim DocWordRs As ADODB.Recordset
         Dim rsAccount As ADODB.Recordset
-        Dim I As Integer
-        Dim stTmp As String
+        Dim accLen As Integer
+        Dim origFileNo As String
 
         Try
             ' Single quotes in each value are doubled before it is placed in the SQL text.
@@ -92,21 +92,21 @@ Public Class MishDocData
             MsgBox("SaveFileInMish - 1 " & Err.Description)
         End Try
         Try
-            stTmp = file_noStr
+            origFileNo = file_noStr
             ' Each "\" or "/" in the original file number runs the check again, so a file
             ' number that still begins with the account number after one strip is stripped
-            ' again. Mid from I + 2 skips the account number and one separator: account "123"
+            ' again. Mid from accLen + 2 skips the account number and one separator: account "123"
             ' with file "123/45" gives "45".
-            For k = 1 To Len(stTmp)
-                If "\" = Mid(stTmp, k, 1) Then
-                    I = Len(Trim(Account_noStr))
-                    If Account_noStr = Left(file_noStr, I) Then
-                        file_noStr = Mid(file_noStr, I + 2)
+            For k = 1 To Len(origFileNo)
+                If "\" = Mid(origFileNo, k, 1) Then
+                    accLen = Len(Trim(Account_noStr))
+                    If Account_noStr = Left(file_noStr, accLen) Then
+                        file_noStr = Mid(file_noStr, accLen + 2)
                     End If
-                ElseIf "/" = Mid(stTmp, k, 1) Then
-                    I = Len(Trim(Account_noStr))
-                    If Account_noStr = Left(file_noStr, I) Then
-                        file_noStr = Mid(file_noStr, I + 2)
+                ElseIf "/" = Mid(origFileNo, k, 1) Then
+                    accLen = Len(Trim(Account_noStr))
+                    If Account_noStr = Left(file_noStr, accLen) Then
+                        file_noStr = Mid(file_noStr, accLen + 2)
                     End If
                 End If
             Next
@@ -259,10 +259,10 @@ Public Class MishDocData
     Public Function F_BringDocNumber() As String
         Dim rsDocNUm As ADODB.Recordset
         Dim docNumStr As String
-        Dim access_no As String
+        Dim nextDocNoStr As String
 
-        Dim docCode As Integer
-        Dim num As Long
+        Dim padPos As Integer
+        Dim nextDocNo As Long
 
         rsDocNUm = New ADODB.Recordset
         Dim rsDocHelp As New ADODB.Recordset
@@ -278,57 +278,57 @@ Public Class MishDocData
         End Try
         Try
             If oai.dcfn!DocCount.Value.ToString = "1" Then
-                rsDocHelp = oai.GetRecordsetToForm(access_no, "glblawyer999", 1, "", "", True)
+                rsDocHelp = oai.GetRecordsetToForm(nextDocNoStr, "glblawyer999", 1, "", "", True)
                 If Not rsDocHelp.EOF Then
                     rsDocHelp.MoveFirst()
                     ' An empty Credit means no counter has been stored yet, so it is seeded
                     ' from MaxDocNo plus one.
                     If rsDocHelp!Credit.Value.ToString = "" Then
-                        rsDocNUm = oai.GetRecordsetToForm(access_no, "MaxDocNo", 1, "", "", False)
+                        rsDocNUm = oai.GetRecordsetToForm(nextDocNoStr, "MaxDocNo", 1, "", "", False)
                         ' With codbc, f_get_last_document may raise the candidate above the
                         ' highest marker row in TLB035_Help and records the number it hands
                         ' out there. CLng of the padded result drops the leading zeros for
                         ' DocNoZer.
                         If oai.codbc Then
-                            access_no = f_get_last_document(CLng(rsDocNUm.Fields("MaxNo").Value.ToString) + 1)
-                            DocNoZer = CLng(access_no)
+                            nextDocNoStr = f_get_last_document(CLng(rsDocNUm.Fields("MaxNo").Value.ToString) + 1)
+                            DocNoZer = CLng(nextDocNoStr)
                         Else
                             If IsDBNull(rsDocNUm!MaxNo.Value) Then
                                 DocNoZer = "1"
-                                access_no = "0000001"
+                                nextDocNoStr = "0000001"
                             Else
-                                num = CLng(rsDocNUm!MaxNo.Value.ToString) + 1
-                                DocNoZer = num
-                                access_no = num
+                                nextDocNo = CLng(rsDocNUm!MaxNo.Value.ToString) + 1
+                                DocNoZer = nextDocNo
+                                nextDocNoStr = nextDocNo
                             End If
                         End If
                     Else
                         If oai.codbc Then
-                            access_no = f_get_last_document(CLng(rsDocHelp!Credit.Value) + 1)
-                            DocNoZer = CLng(access_no)
+                            nextDocNoStr = f_get_last_document(CLng(rsDocHelp!Credit.Value) + 1)
+                            DocNoZer = CLng(nextDocNoStr)
                         Else
-                            ' For example, Credit "0000041" gives DocNoZer 42 and access_no
+                            ' For example, Credit "0000041" gives DocNoZer 42 and nextDocNoStr
                             ' "42", which is padded below to "0000042".
                             DocNoZer = CLng(rsDocHelp!Credit.Value) + 1
-                            access_no = CLng(rsDocHelp!Credit.Value) + 1
+                            nextDocNoStr = CLng(rsDocHelp!Credit.Value) + 1
                         End If
                     End If
                     ' Puts one "0" in front for every count from the current length up to 6,
                     ' so the result has 7 digits. "42" gets five zeros and becomes "0000042";
                     ' a value of 7 or more digits is left unchanged.
-                    For docCode = (access_no.Length) To 6 Step 1
-                        access_no = "0" & access_no
+                    For padPos = nextDocNoStr.Length To 6 Step 1
+                        nextDocNoStr = "0" & nextDocNoStr
                     Next
                     ' The counter is written back before the file is saved, so a number is
                     ' used up even if the later steps fail.
-                    rsDocHelp!Credit.Value = access_no
+                    rsDocHelp!Credit.Value = nextDocNoStr
                     rsDocHelp.Update()
 
                     ' For offices with this name prefix, the new number with a trailing "0" is
                     ' also added as a marker row in TLB035_Help, e.g. "00000420" for Credit
                     ' "0000042".
                     If Left(oai.dcfn!Office_Name.Value.ToString, 5) = "אלמוג" Then
-                        rsDocNUm = oai.GetRecordsetToForm(access_no, "TLB035_Help", 1, "", "", False)
+                        rsDocNUm = oai.GetRecordsetToForm(nextDocNoStr, "TLB035_Help", 1, "", "", False)
                         rsDocNUm.AddNew()
                         rsDocNUm.Fields("Account_No_35").Value = "9999999999999999"
                         rsDocNUm.Fields("file_no_35").Value = "9999999999999999999999999"
@@ -342,23 +342,23 @@ Public Class MishDocData
                     ' With no glblawyer999 row yet, a new one is added and started from
                     ' MaxDocNo plus one, or from "0000001" when MaxDocNo is null.
                     rsDocHelp.AddNew()
-                    rsDocNUm = oai.GetRecordsetToForm(access_no, "MaxDocNo", 1, "", "", False)
+                    rsDocNUm = oai.GetRecordsetToForm(nextDocNoStr, "MaxDocNo", 1, "", "", False)
                     If IsDBNull(rsDocNUm!MaxNo.Value) Then
                         DocNoZer = "1"
                         rsDocHelp.Fields("Credit").Value = "0000001"
                     Else
                         If oai.codbc Then
-                            access_no = f_get_last_document(CLng(rsDocNUm.Fields("MaxNo").Value.ToString) + 1)
-                            DocNoZer = CLng(access_no)
+                            nextDocNoStr = f_get_last_document(CLng(rsDocNUm.Fields("MaxNo").Value.ToString) + 1)
+                            DocNoZer = CLng(nextDocNoStr)
                         Else
-                            num = CLng(rsDocNUm!MaxNo.Value.ToString) + 1
-                            DocNoZer = num
-                            access_no = num
-                            For docCode = (access_no.Length) To 6 Step 1
-                                access_no = "0" & access_no
+                            nextDocNo = CLng(rsDocNUm!MaxNo.Value.ToString) + 1
+                            DocNoZer = nextDocNo
+                            nextDocNoStr = nextDocNo
+                            For padPos = nextDocNoStr.Length To 6 Step 1
+                                nextDocNoStr = "0" & nextDocNoStr
                             Next
                         End If
-                        rsDocHelp.Fields("Credit").Value = access_no
+                        rsDocHelp.Fields("Credit").Value = nextDocNoStr
                     End If
                     rsDocHelp.Update()
                     rsDocNUm.Close()
@@ -375,9 +375,9 @@ Public Class MishDocData
                 ' Modes 2 and 3 fall through to the block below, which turns MaxNo into the
                 ' next number. Any other DocCount value leaves rsDocNUm unopened, so the block
                 ' below goes to its message and the function returns Nothing.
-                rsDocNUm = oai.GetRecordsetToForm(access_no, "MaxDocNo", 1, Account_real, "", False)
+                rsDocNUm = oai.GetRecordsetToForm(nextDocNoStr, "MaxDocNo", 1, Account_real, "", False)
             ElseIf oai.dcfn!DocCount.Value.ToString = "3" Then
-                rsDocNUm = oai.GetRecordsetToForm(access_no, "MaxDocNo", 1, Account_real, file_real, False)
+                rsDocNUm = oai.GetRecordsetToForm(nextDocNoStr, "MaxDocNo", 1, Account_real, file_real, False)
             End If
         Catch ex As Exception
             MsgBox("Doc-Count = 1: F_BringDocNumber " & Err.Description)
@@ -394,16 +394,16 @@ Public Class MishDocData
                     DocNoZer = "1"
                     F_BringDocNumber = "0000001"
                 Else
-                    num = CLng(rsDocNUm!MaxNo.Value.ToString) + 1
-                    DocNoZer = num
-                    access_no = num
-                    For docCode = (access_no.Length) To 6 Step 1
-                        access_no = "0" & access_no
+                    nextDocNo = CLng(rsDocNUm!MaxNo.Value.ToString) + 1
+                    DocNoZer = nextDocNo
+                    nextDocNoStr = nextDocNo
+                    For padPos = nextDocNoStr.Length To 6 Step 1
+                        nextDocNoStr = "0" & nextDocNoStr
                     Next
-                    F_BringDocNumber = access_no
+                    F_BringDocNumber = nextDocNoStr
                 End If
             Else
-                num = CLng(rsDocNUm!MaxNo.Value) + 1
+                nextDocNo = CLng(rsDocNUm!MaxNo.Value) + 1
                 DocNoZer = "1"
                 F_BringDocNumber = "0000001"
             End If
@@ -571,12 +571,12 @@ L1:
     ''' Word_Dir is null it returns at once and Location keeps its earlier value.
     ''' </summary>
     Public Function f_new_dir() As String
-        Dim disk_type As String
+        Dim targetDir As String
         Dim err_no As String
         Dim dirStr As String
-        Dim testA As String
+        Dim foundDir As String
         Dim strTmp As String
-        Dim I As Integer
+        Dim accLen As Integer
         Dim stTmp As String
 
         Try
@@ -599,13 +599,13 @@ L1:
             If Not IsDBNull(oai.dcfn!Compatibale) Then
                 If oai.dcfn!Compatibale.Value.ToString = "1" Then
                     If IsNumeric(Account_noStr) And IsNumeric(file_noStr) Then
-                        I = Len(Trim(CDbl(Account_noStr).ToString))
-                        If CDbl(Account_noStr) = (CDbl(Left(file_noStr.ToString, I))) Then
+                        accLen = Len(Trim(CDbl(Account_noStr).ToString))
+                        If CDbl(Account_noStr) = CDbl(Left(file_noStr.ToString, accLen)) Then
                         End If
                     Else
-                        I = Len(Trim(Account_noStr))
-                        If Account_noStr = Left(file_noStr, I) Then
-                            file_noStr = Mid(file_noStr, I + 2)
+                        accLen = Len(Trim(Account_noStr))
+                        If Account_noStr = Left(file_noStr, accLen) Then
+                            file_noStr = Mid(file_noStr, accLen + 2)
                         End If
                     End If
 
@@ -659,24 +659,24 @@ L1:
             If oai.dcfn!Office_Name.Value.ToString.Length >= 16 Then
                 If oai.dcfn!Office_Name.Value.ToString.Substring(0, 16) = "ד. כרמלי ושותפים" Then
                     err_no = "2"
-                    disk_type = Trim(oai.win4groupdir.Substring(0, 1) & ":" & dirStr.Substring(7, dirStr.Length - 7))
+                    targetDir = Trim(oai.win4groupdir.Substring(0, 1) & ":" & dirStr.Substring(7, dirStr.Length - 7))
                 Else
                     err_no = "3"
-                    disk_type = Trim(dirStr)
+                    targetDir = Trim(dirStr)
                 End If
             Else
                 err_no = "3"
-                disk_type = Trim(dirStr)
+                targetDir = Trim(dirStr)
             End If
 
             err_no = "4"
             ' Dir returns "" when nothing matches, which is taken to mean the folder is
             ' absent. The account folder is made here, before the file folder below.
-            testA = Dir(disk_type, FileAttribute.Directory)
+            foundDir = Dir(targetDir, FileAttribute.Directory)
             err_no = "5"
-            If testA = "" Then
+            If foundDir = "" Then
                 err_no = "6"
-                MkDir(disk_type)
+                MkDir(targetDir)
                 err_no = "7"
             End If
         Catch ex As Exception
@@ -693,16 +693,16 @@ L1:
                 End If
                 If oai.dcfn!Office_Name.Value.ToString.Length >= 16 Then
                     If oai.dcfn!Office_Name.Value.ToString.Substring(0, 16) = "ד. כרמלי ושותפים" Then
-                        disk_type = Trim(oai.win4groupdir.Substring(0, 1) & ":" & dirStr.Substring(7, dirStr.Length - 7))
+                        targetDir = Trim(oai.win4groupdir.Substring(0, 1) & ":" & dirStr.Substring(7, dirStr.Length - 7))
                     Else
-                        disk_type = Trim(dirStr)
+                        targetDir = Trim(dirStr)
                     End If
                 Else
-                    disk_type = Trim(dirStr)
+                    targetDir = Trim(dirStr)
                 End If
-                testA = Dir(disk_type, FileAttribute.Directory)
-                If testA = "" Then
-                    MkDir(disk_type)
+                foundDir = Dir(targetDir, FileAttribute.Directory)
+                If foundDir = "" Then
+                    MkDir(targetDir)
                 End If
                 If Right(oai.dcfn!Word_Dir.Value.ToString, 1) = "\" Then
                     Location = oai.dcfn!Word_Dir.Value.ToString & Account_noStr & "\" & file_noStr
@@ -1065,7 +1065,7 @@ L1:
         Dim maxNumStr As String
         Dim rsDoNum As ADODB.Recordset
         Dim StrSQL As String
-        Dim accessNo As Integer
+        Dim padPos As Integer
         On Error GoTo L0
         StrSQL = "SELECT max(Doc_No_35) as mx FROM TLB035_Help WHERE [Account_No_35] = '9999999999999999' and [file_no_35] = '9999999999999999999999999'"
         rsDoNum = New ADODB.Recordset
@@ -1076,18 +1076,18 @@ L1:
             ' + 1 is used.
             If CDbl(rsDoNum.Fields("mx").Value) < CDbl(maxnum) Then
                 maxNumStr = maxnum
-                For accessNo = maxnum.Length To 6 Step 1
+                For padPos = maxnum.Length To 6 Step 1
                     maxNumStr = "0" & maxNumStr
                 Next
             Else
                 maxNumStr = CDbl(rsDoNum.Fields("mx").Value) + 1
-                For accessNo = maxNumStr.Length To 6 Step 1
+                For padPos = maxNumStr.Length To 6 Step 1
                     maxNumStr = "0" & maxNumStr
                 Next
             End If
         Else
             maxNumStr = maxnum
-            For accessNo = maxnum.Length To 6 Step 1
+            For padPos = maxnum.Length To 6 Step 1
                 maxNumStr = "0" & maxNumStr
             Next
         End If
@@ -1109,7 +1109,7 @@ L1:
 ' Resume re-runs the statement that failed.
 L0:
         maxNumStr = CDbl(maxNumStr) + 1
-        For accessNo = maxNumStr.Length To 6 Step 1
+        For padPos = maxNumStr.Length To 6 Step 1
             maxNumStr = "0" & maxNumStr
         Next
         rsDoNum.Fields("Doc_No_35").Value = maxNumStr
