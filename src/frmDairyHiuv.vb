@@ -353,34 +353,33 @@ Public Class frmDairyHiuv
     ''' </summary>
     Private Function convertMinToHour(ByVal minit As Integer) As String
         Dim strReturn As String
-        Dim str1 As String
-        Dim num As Integer
+        Dim errStr As String
+        Dim intPart As Integer
         Try
             ' Rounds to two decimals first; the hour digits are then cut from the text. 119
             ' minutes (1.98) still gives hour 1 and minutes 119-60=59.
-            Dim num2 As Double = CDbl(Format((minit / 60), "#,###.00"))
-            If num2 < 10 Then
-                strReturn = ("0" & num2.ToString.Substring(0, 1) & ":")
-                num = num2.ToString.Substring(0, 1)
+            Dim dblHours As Double = CDbl(Format(minit / 60, "#,###.00"))
+            If dblHours < 10 Then
+                strReturn = "0" & dblHours.ToString.Substring(0, 1) & ":"
+                intPart = dblHours.ToString.Substring(0, 1)
             Else
-                If num2 > 23 Then
-                    strReturn = "23:59"
-                    convertMinToHour = strReturn
+                If dblHours > 23 Then
+                    convertMinToHour = "23:59"
                     Exit Function
                 Else
-                    strReturn = (num2.ToString.Substring(0, 2) & ":")
-                    num = num2.ToString.Substring(0, 2)
+                    strReturn = dblHours.ToString.Substring(0, 2) & ":"
+                    intPart = dblHours.ToString.Substring(0, 2)
                 End If
             End If
-            num = (minit - (60 * num))
-            If num < 10 Then
-                strReturn = (strReturn & "0" & num.ToString)
+            intPart = minit - (60 * intPart)
+            If intPart < 10 Then
+                strReturn = strReturn & "0" & intPart.ToString
             Else
-                strReturn = (strReturn & num.ToString)
+                strReturn = strReturn & intPart.ToString
             End If
             convertMinToHour = strReturn
         Catch ex As Exception
-            MsgBox(Err.Description + "convertMinToHour --- errStr = " & str1)
+            MsgBox(Err.Description + "convertMinToHour --- errStr = " & errStr)
         End Try
     End Function
 
@@ -414,8 +413,8 @@ Public Class frmDairyHiuv
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' Avoid undefined variables
-        Dim wrds As String
-        Dim today As Date, bymonth As String, dayY As String = "", year As String = ""
+        Dim sSQL As String
+        Dim workDate As Date, bymonth As String, dayY As String = "", year As String = ""
         Dim dayofweek As String, page_no As String, Line_no As String
         Dim unit_price As String
 
@@ -471,8 +470,7 @@ Public Class frmDairyHiuv
         Dim remark As String = Me.Remarks.Text
         ' CtlText is read by fixed positions as dd/MM/yyyy, the layout written at Load. IsDate
         ' above only checks that it parses.
-        Dim tempDate As New Date(CInt(Date_18msk.CtlText.Substring(6, 4)), CInt(Date_18msk.CtlText.Substring(3, 2)), CInt(Date_18msk.CtlText.Substring(0, 2)))
-        today = tempDate
+        workDate = New Date(CInt(Date_18msk.CtlText.Substring(6, 4)), CInt(Date_18msk.CtlText.Substring(3, 2)), CInt(Date_18msk.CtlText.Substring(0, 2)))
 
         year = Date_18msk.CtlText.Substring(6, 4)
         bymonth = Date_18msk.CtlText.Substring(3, 2)
@@ -482,11 +480,11 @@ Public Class frmDairyHiuv
         ' This query also serves as the cursor the new row is added through, so it stays open with
         ' an optimistic lock until Update. The last page in the month plus one becomes page_no;
         ' with no rows it stays "0001", and Line_no is always "01".
-        wrds = "SELECT * FROM Tlb018 WHERE [Year_017] = '" & F_QuotationMarks(year) & "' AND " & _
+        sSQL = "SELECT * FROM Tlb018 WHERE [Year_017] = '" & F_QuotationMarks(year) & "' AND " & _
                     "[Month_017] = '" & F_QuotationMarks(bymonth) & "' AND [Status]='1' and " & _
                     "C_System_No_001 = '" & F_QuotationMarks(oai.currSys) & "' order by page_no"
         Dim rs As New ADODB.Recordset
-        rs.Open(wrds, oai.oleDbConn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+        rs.Open(sSQL, oai.oleDbConn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
         If rs.EOF = False Then
             rs.MoveLast()
             ' page_no is zero-padded to four digits, so text order under "order by page_no"
@@ -495,7 +493,7 @@ Public Class frmDairyHiuv
         End If
         ' DayOfWeek.ToString gives the English enum name whatever the culture, so exactly one line
         ' below matches.
-        dayofweek = today.DayOfWeek.ToString
+        dayofweek = workDate.DayOfWeek.ToString
         If dayofweek.ToLower = "sunday" Then dayofweek = "א"
         If dayofweek.ToLower = "monday" Then dayofweek = "ב"
         If dayofweek.ToLower = "tuesday" Then dayofweek = "ג"
@@ -640,7 +638,6 @@ Public Class frmDairyHiuv
         Dim FrmtFee As String = "0"
         Dim retFeeType As String
         Dim Ausrs As ADODB.Recordset
-        Dim bi As Double
         Dim myErrStr As String = ""
         Dim retFeeFixed As String = "0"
         Dim retFixFrmt As String
@@ -726,9 +723,7 @@ Public Class frmDairyHiuv
                                     ' Under model 3 the stored value is a percentage of the price
                                     ' list rate, rounded to two decimals. 80 with a base of 250
                                     ' gives 200.00.
-                                    bi = CDbl(Ausrs.Fields("Prcnt_Price015").Value.ToString) * retFixFee / 100
-
-                                    FixFee = CDbl(Format(bi, "#,###.00"))
+                                    FixFee = CDbl(Format(CDbl(Ausrs.Fields("Prcnt_Price015").Value.ToString) * retFixFee / 100, "#,###.00"))
                                 Else
                                     FixFee = CDbl(Ausrs.Fields("Prcnt_Price015").Value.ToString)
                                 End If
@@ -1022,7 +1017,7 @@ Public Class frmDairyHiuv
     Public Function F_QuotationMarks(ByVal FieldStr As String) As String
         ' 'quit Quotation Marks
         Dim FieldLength As Integer
-        Dim ret As Integer
+        Dim quotePos As Integer
         Dim CurrentFromW As Integer
         Dim NextWordIn As Integer
 
@@ -1036,18 +1031,18 @@ Public Class frmDairyHiuv
             End If
             CurrentFromW = 1
             While CurrentFromW <= FieldLength
-                ret = 0
-                ret = InStr(CurrentFromW, FieldStr, "'")
-                ret = InStr(CurrentFromW, FieldStr, "'", CompareMethod.Text)
-                If ret > 0 Then ''If one sign '
-                    NextWordIn = ret + 1
+                quotePos = 0
+                quotePos = InStr(CurrentFromW, FieldStr, "'")
+                quotePos = InStr(CurrentFromW, FieldStr, "'", CompareMethod.Text)
+                If quotePos > 0 Then ''If one sign '
+                    NextWordIn = quotePos + 1
                     If Mid(FieldStr, NextWordIn, 1) = "'" Then
                         CurrentFromW = NextWordIn + 1
                     Else
 
                         ' After inserting, the length grows by one and the scan resumes past the
                         ' new pair.
-                        FieldStr = Mid(FieldStr, 1, ret) & "'" & Mid(FieldStr, ret + 1, FieldLength - ret) 'add sign '
+                        FieldStr = Mid(FieldStr, 1, quotePos) & "'" & Mid(FieldStr, quotePos + 1, FieldLength - quotePos) 'add sign '
                         FieldLength = FieldLength + 1
                         CurrentFromW = NextWordIn + 1
                     End If
@@ -1063,13 +1058,13 @@ Public Class frmDairyHiuv
 
     Private Sub Amount_Total_KeyDownEvent(ByVal sender As Object, ByVal e As AxMSMask.MaskEdBoxEvents_KeyDownEvent) Handles Amount_Total.KeyDownEvent
         ' Enter (key code 13) moves focus on to the next entry field.
-        If e.keyCode = 13 Then
+        If e.keyCode = Keys.Enter Then
             Amount_Pay.Focus()
         End If
     End Sub
 
     Private Sub Amount_Pay_KeyDownEvent(ByVal sender As Object, ByVal e As AxMSMask.MaskEdBoxEvents_KeyDownEvent) Handles Amount_Pay.KeyDownEvent
-        If e.keyCode = 13 Then
+        If e.keyCode = Keys.Enter Then
             Remarks.Focus()
         End If
     End Sub

@@ -14,7 +14,7 @@ Public Class frmSync
 
     Private Sub frmSync_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         RadioButton2.Checked = True
-        Dim j As Integer
+        Dim accountIndex As Integer
         Try
             AccountCmb.DataSource = Nothing
             AccountCmb.Items.Clear()
@@ -33,10 +33,10 @@ Public Class frmSync
                 Do While Not accountRs.EOF
                     arrAccount.Add(New ArrayRec5(accountRs.Fields("Name_009").Value.ToString, "", accountRs.Fields("Account_No").Value.ToString, "", ""))
                     If accountRs.Fields("Account_No").Value.ToString = oai.currAccountNo Then
-                        ' j starts at 0, so if the current account number is not in the list the
+                        ' accountIndex starts at 0, so if the current account number is not in the list the
                         ' first employee is preselected; with duplicate numbers the last match
                         ' wins.
-                        j = i
+                        accountIndex = i
                     End If
                     i += 1
                     accountRs.MoveNext()
@@ -46,7 +46,7 @@ Public Class frmSync
                 AccountCmb.DataSource = arrAccount
                 AccountCmb.DisplayMember = "v1"
                 AccountCmb.ValueMember = "v3"
-                AccountCmb.SelectedIndex = j
+                AccountCmb.SelectedIndex = accountIndex
             End If
             accountRs.Close()
             accountRs = Nothing
@@ -94,7 +94,7 @@ Public Class frmSync
 
         Try
 
-            'שלב א2 בחירת משתמש אם לא נבחר
+            'בחירת משתמש אם לא נבחר
             If AccountCmb.SelectedIndex < 0 Or AccountCmb.Text = "" Then
                 MsgBox("בחר עובד")
                 ' Leaving here skips the reference clearing at the end.
