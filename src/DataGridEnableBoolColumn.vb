@@ -117,17 +117,16 @@ Public Class DataGridEnableBoolColumn
     Public Sub ManageBoolValueChanging(ByVal rowNum As Integer, ByVal colNum As Integer)
         Dim mousePosition As Point = Me.DataGridTableStyle.DataGrid.PointToClient(Control.MousePosition)
         Dim thisDataGrid As DataGrid = Me.DataGridTableStyle.DataGrid
-        Dim coordinate As Boolean = Control.MouseButtons = Windows.Forms.MouseButtons.Left AndAlso _
+        Dim isClickInCell As Boolean = Control.MouseButtons = Windows.Forms.MouseButtons.Left AndAlso _
                 thisDataGrid.GetCellBounds(thisDataGrid.CurrentCell).Contains(mousePosition)
 
-        Dim changedWithSpace As Boolean = (thisDataGrid.Focused AndAlso coordinate)
+        Dim isClickInFocusedGrid As Boolean = (thisDataGrid.Focused AndAlso isClickInCell)
 
         ' Only a click on the row being edited flips saveValue and reports the flipped value.
-        If Not lockValue AndAlso beingEdited AndAlso changedWithSpace AndAlso saveRow = rowNum Then
+        If Not lockValue AndAlso beingEdited AndAlso isClickInFocusedGrid AndAlso saveRow = rowNum Then
             saveValue = Not saveValue
             lockValue = False
-            Dim e As BoolValueChangedEventArgs = New BoolValueChangedEventArgs(rowNum, colNum, saveValue)
-            RaiseEvent BoolValueChanged(Me, e)
+            RaiseEvent BoolValueChanged(Me, New BoolValueChangedEventArgs(rowNum, colNum, saveValue))
         End If
         ' Column 0 toggles only when a caller has armed it with oldRow = 0 and currentRow = this
         ' row. Both are reset afterwards, so one arming gives exactly one toggle.

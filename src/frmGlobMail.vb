@@ -5,12 +5,12 @@ Public Class frmGlobMail
     ''' Cell of the last MouseDown. The in-cell editor handlers write to this row and column.
     ''' </summary>
     Dim hitTestGrid As DataGrid.HitTestInfo
-    Dim arrstr() As String
-    Dim arrobj() As Object
+    Dim arrColNames() As String
+    Dim arrRowValues() As Object
     ''' <summary>
     ''' Index of the last grid column (8), set in CreateGrid.
     ''' </summary>
-    Private numOfColInGrid As Int32
+    Private lastColInGrid As Int32
     ''' <summary>
     ''' Number of attachment rows. It is 0 when the mail has no attachments or several mails are
     ''' selected.
@@ -55,7 +55,7 @@ Public Class frmGlobMail
     Private arrCust As New ArrayList, arrFile As New ArrayList
     Private arrSub As New ArrayList, arrSubNos As New ArrayList
     Private arrAccount As New ArrayList
-    Private aBool As Boolean
+    Private mustFieldsMarked As Boolean
     Private numSelectedMails As Integer
     Private MyItem As OutlookItem
     ''' <summary>
@@ -130,7 +130,7 @@ Public Class frmGlobMail
     ''' employee list.
     ''' </summary>
     Private Sub dataLoad()
-        Dim i As Integer, arrayNoOfDiffrence As Integer
+        Dim i As Integer, accountRowIndex As Integer
         Dim datacol As DataColumn = Nothing
         Try
             i = 1
@@ -178,35 +178,35 @@ Public Class frmGlobMail
             If numSelectedMails = 1 Then
                 i = 7
                 Try
-                    Dim count As Integer
-                    Dim bo As Boolean = True
+                    Dim attachIndex As Integer
+                    Dim nextRowFlag As Boolean = True
                     numOfRowInGrid = 0
-                    If (oMI.Attachments.Count) > 0 Then
+                    If oMI.Attachments.Count > 0 Then
                         ' Outlook attachment collections are 1-based, so grid row count holds
                         ' attachment count + 1. The save loops in Button1_Click rely on the
                         ' same row-to-attachment mapping. Mono's DataGrid fails on the first row
                         ' added to an empty read-only grid, so the rows are loaded unbound.
                         AttchDataGrid.DataSource = Nothing
-                        For count = (0) To (oMI.Attachments.Count) - 1
-                            If bo Then
+                        For attachIndex = 0 To oMI.Attachments.Count - 1
+                            If nextRowFlag Then
                                 ' One grid row per attachment, in column order. The values are
                                 ' the select flag False, the file name, six empty strings for
                                 ' columns 2 to 7, and the hidden column 8 flag. The flag
-                                ' alternates with bo, so three attachments give True, False,
+                                ' alternates with nextRowFlag, so three attachments give True, False,
                                 ' True in column 8.
-                                arrobj = New Object() {False, oMI.Attachments(count + 1).FileName, "", "", "", "", "", "", True}
+                                arrRowValues = New Object() {False, oMI.Attachments(attachIndex + 1).FileName, "", "", "", "", "", "", True}
 
-                                bo = False
+                                nextRowFlag = False
                             Else
-                                arrobj = New Object() {False, oMI.Attachments(count + 1).FileName, "", "", "", "", "", "", False}
-                                bo = True
+                                arrRowValues = New Object() {False, oMI.Attachments(attachIndex + 1).FileName, "", "", "", "", "", "", False}
+                                nextRowFlag = True
 
                             End If
-                            attchDataTable.LoadDataRow(arrobj, True)
+                            attchDataTable.LoadDataRow(arrRowValues, True)
                             ' After the loop this equals Attachments.Count. It stays 0 when
                             ' several mails are selected, which leaves the grid empty and
                             ' blocks editors through the MouseDown bounds check.
-                            numOfRowInGrid = count + 1
+                            numOfRowInGrid = attachIndex + 1
                         Next
                         AttchDataGrid.DataSource = attchDataTable
                     End If
@@ -272,8 +272,7 @@ Public Class frmGlobMail
         Try
             ' Date_18msk gets the received date as dd/MM/yyyy. In the single-mail save this
             ' text, not ReceivedTime, is what gets passed.
-            Dim s As DateTime = oMI.ReceivedTime
-            If s.ToString <> "" Then Date_18msk.CtlText = Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString()
+            If oMI.ReceivedTime.ToString <> "" Then Date_18msk.CtlText = Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString()
         Catch ex As Exception
             MsgBox(ex.Message + " oai.m_olMailItem.ReceivedTime.Date - frmGlobMail_DataLoad")
         End Try
@@ -281,7 +280,7 @@ Public Class frmGlobMail
         ' Mode 1 only paints the labels of mandatory fields red. CheckMustFieldsGrid later
         ' reads those colours as its list of mandatory fields, so this call must happen before
         ' any save.
-        aBool = SetCheckMustFields(1)
+        mustFieldsMarked = SetCheckMustFields(1)
 
         Dim indexAccount As Int32
         Try
@@ -303,9 +302,9 @@ Public Class frmGlobMail
                     ' If currAccountNo is not in the list, indexAccount keeps its default 0,
                     ' and the first employee is selected.
                     If accountRs.Fields("Account_No").Value.ToString = oai.currAccountNo Then
-                        indexAccount = arrayNoOfDiffrence
+                        indexAccount = accountRowIndex
                     End If
-                    arrayNoOfDiffrence = arrayNoOfDiffrence + 1
+                    accountRowIndex = accountRowIndex + 1
                     accountRs.MoveNext()
                 End While
                 AccountCmb.DataSource = arrAccount
@@ -925,7 +924,7 @@ Public Class frmGlobMail
             ' Each name is at once the header, the column style mapping name and the DataTable
             ' column name. BoolValueChanged also finds column 0 by its name. Changing one
             ' without the others breaks the binding.
-            arrstr = New String() {"בחר", "שם קובץ מצורף", "סוג מסמך", "נושא", "תת נושא", "שם נמען", "תאור", "SubjCode", "z"}
+            arrColNames = New String() {"בחר", "שם קובץ מצורף", "סוג מסמך", "נושא", "תת נושא", "שם נמען", "תאור", "SubjCode", "z"}
             i = 1
             ' Create a new DataTable.
             attchDataTable = New DataTable("atachments")
@@ -933,8 +932,8 @@ Public Class frmGlobMail
             i = 2
             datagridtxtBoleanColumn = New DataGridEnableBoolColumn(0, Me.AttchDataGrid)
             With datagridtxtBoleanColumn
-                .HeaderText = arrstr(0)
-                .MappingName = arrstr(0)
+                .HeaderText = arrColNames(0)
+                .MappingName = arrColNames(0)
                 .Width = 50
             End With
             AddHandler datagridtxtBoleanColumn.SetCellFormat, AddressOf SetCellFormat
@@ -948,8 +947,8 @@ Public Class frmGlobMail
             For j = 1 To 7
                 datagridtxtTextBoxColumn = New DataGridEnableTextBoxColumn(j, Me.AttchDataGrid)
                 With datagridtxtTextBoxColumn
-                    .HeaderText = arrstr(j)
-                    .MappingName = arrstr(j)
+                    .HeaderText = arrColNames(j)
+                    .MappingName = arrColNames(j)
                     If j = 6 Then
                         .Width = 220
                     ElseIf j = 7 Then
@@ -965,8 +964,8 @@ Public Class frmGlobMail
             i = 4
             datagridtxtBoleanColumn = New DataGridEnableBoolColumn(8, Me.AttchDataGrid)
             With datagridtxtBoleanColumn
-                .HeaderText = arrstr(8)
-                .MappingName = arrstr(8)
+                .HeaderText = arrColNames(8)
+                .MappingName = arrColNames(8)
                 .Width = 0
             End With
             AddHandler datagridtxtBoleanColumn.SetCellFormat, AddressOf SetCellFormat
@@ -977,7 +976,7 @@ Public Class frmGlobMail
             ' DataTable columns follow the same order as the styles. Columns 0 and 8 are
             ' Boolean, default False; 1 to 7 are String, default empty. So blank cells read as
             ' "" in the save fallbacks.
-            Dim colname As String = arrstr(0)
+            Dim colname As String = arrColNames(0)
             datacol = New DataColumn(colname)
             With datacol
                 .DataType = System.Type.GetType("System.Boolean")
@@ -985,7 +984,7 @@ Public Class frmGlobMail
             End With
             attchDataTable.Columns.Add(datacol)
             For j = 1 To 7
-                colname = arrstr(j)
+                colname = arrColNames(j)
                 datacol = New DataColumn(colname)
                 With datacol
                     .DataType = System.Type.GetType("System.String")
@@ -995,7 +994,7 @@ Public Class frmGlobMail
 
             Next
 
-            datacol = New DataColumn(arrstr(8))
+            datacol = New DataColumn(arrColNames(8))
             With datacol
                 .DataType = System.Type.GetType("System.Boolean")
                 .DefaultValue = False
@@ -1004,7 +1003,7 @@ Public Class frmGlobMail
 
             ' Index of the last column, not a count. The MouseDown bounds check compares
             ' against it.
-            numOfColInGrid = 8
+            lastColInGrid = 8
             i = 6
             ' Bind the DataGrid to the DataTable.
             AttchDataGrid.DataSource = attchDataTable
@@ -1027,8 +1026,8 @@ Public Class frmGlobMail
             i = 8
             ' Styles are fetched by position, so the order of the Add calls above fixes these
             ' indexes.
-            datagridtextBox0 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(0), DataGridEnableBoolColumn)
-            AddHandler datagridtextBox0.BoolValueChanged, AddressOf SetBoolValues
+            datagridBoolColumn0 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(0), DataGridEnableBoolColumn)
+            AddHandler datagridBoolColumn0.BoolValueChanged, AddressOf SetBoolValues
             datagridtextBox1 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(1), DataGridEnableTextBoxColumn)
             datagridtextBox2 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(2), DataGridEnableTextBoxColumn)
             datagridtextBox3 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(3), DataGridEnableTextBoxColumn)
@@ -1036,9 +1035,9 @@ Public Class frmGlobMail
             datagridtextBox5 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(5), DataGridEnableTextBoxColumn)
             datagridtextBox6 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(6), DataGridEnableTextBoxColumn)
             datagridtextBox7 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(7), DataGridEnableTextBoxColumn)
-            datagridtextBox = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(8), DataGridEnableBoolColumn)
+            datagridBoolColumn8 = CType(AttchDataGrid.TableStyles(0).GridColumnStyles(8), DataGridEnableBoolColumn)
 
-            AddHandler datagridtextBox0.BoolValueChanged, AddressOf SetBoolValues
+            AddHandler datagridBoolColumn0.BoolValueChanged, AddressOf SetBoolValues
 
             i = 9
         Catch ex As Exception
@@ -1046,8 +1045,8 @@ Public Class frmGlobMail
         End Try
 
     End Sub
-    Private WithEvents datagridtextBox As DataGridEnableBoolColumn
-    Private WithEvents datagridtextBox0 As DataGridEnableBoolColumn
+    Private WithEvents datagridBoolColumn8 As DataGridEnableBoolColumn
+    Private WithEvents datagridBoolColumn0 As DataGridEnableBoolColumn
     Private WithEvents datagridtextBox1 As DataGridEnableTextBoxColumn
     Private WithEvents datagridtextBox2 As DataGridEnableTextBoxColumn
     Private WithEvents datagridtextBox3 As DataGridEnableTextBoxColumn
@@ -1059,13 +1058,13 @@ Public Class frmGlobMail
         Dim i As Int32
         Try
             hitTestGrid = Me.AttchDataGrid.HitTest(e.X, e.Y)
-            ' HitTest reports -1 for row and column outside cells. numOfColInGrid is the last
+            ' HitTest reports -1 for row and column outside cells. lastColInGrid is the last
             ' column index, 8, and the row limit comes from the attachment count. So clicks
             ' outside real cells, and any click on an empty grid, never open an editor.
             If Not hitTestGrid Is Nothing Then
                 'Make sure the editing control is only shown
                 ' in the proper column and an existing row.
-                If hitTestGrid.Column < 0 Or hitTestGrid.Column > numOfColInGrid Or hitTestGrid.Row < 0 Or hitTestGrid.Row > numOfRowInGrid - 1 Then
+                If hitTestGrid.Column < 0 Or hitTestGrid.Column > lastColInGrid Or hitTestGrid.Row < 0 Or hitTestGrid.Row > numOfRowInGrid - 1 Then
                     Exit Sub
                 End If
 
@@ -1074,10 +1073,10 @@ Public Class frmGlobMail
                 If ImportMailBtn.Checked Then Exit Sub
                 'CheckBox
                 If hitTestGrid.Column = 0 Then
-                    ' Clicks in the select column record the row on datagridtextBox0 and
+                    ' Clicks in the select column record the row on datagridBoolColumn0 and
                     ' select that grid row.
-                    datagridtextBox0.oldRow = 0
-                    datagridtextBox0.currentRow = hitTestGrid.Row
+                    datagridBoolColumn0.oldRow = 0
+                    datagridBoolColumn0.currentRow = hitTestGrid.Row
                     Me.AttchDataGrid.Select(hitTestGrid.Row)
                 End If
                 'in file column
@@ -1261,17 +1260,17 @@ Public Class frmGlobMail
                 cbFileName.Enabled = False
                 cbFileName.Checked = False
 
-                Dim vari As Int32
-                For vari = 0 To numOfRowInGrid - 1 - 1
-                    Me.AttchDataGrid.Item(vari, 0) = False
-                    Me.datagridtextBox0.currentRow = vari
-                    Me.datagridtextBox0.oldRow = 0
+                Dim rowIndex As Int32
+                For rowIndex = 0 To numOfRowInGrid - 1 - 1
+                    Me.AttchDataGrid.Item(rowIndex, 0) = False
+                    Me.datagridBoolColumn0.currentRow = rowIndex
+                    Me.datagridBoolColumn0.oldRow = 0
                 Next
                 ' Rows 0 to n-2 are cleared and only the last row is set True. With no rows
                 ' the index is -1 and the exception ends in the empty Catch below.
                 Me.AttchDataGrid.Item(numOfRowInGrid - 1, 0) = True
-                Me.datagridtextBox0.currentRow = numOfRowInGrid - 1
-                Me.datagridtextBox0.oldRow = 0
+                Me.datagridBoolColumn0.currentRow = numOfRowInGrid - 1
+                Me.datagridBoolColumn0.oldRow = 0
             End If
             Me.AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
         Catch ex As Exception
@@ -1297,11 +1296,11 @@ Public Class frmGlobMail
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' DocData receives oai here, and mailItemDD before each SaveFileInMish call.
         DocData.oai = oai
-        Dim subject, fileName, extension As String
+        Dim description, docType, extension As String
         Dim i As Int32, j As Int32
         Dim oldCursor As Cursor = Me.Cursor
         Me.Cursor = Cursors.WaitCursor
-        Dim subjCode, tatSubjCode, accountName, descr As String
+        Dim subjName, tatSubjName, senderName, toWhom As String
 
         ' In the single-mail path, Date_18msk's text is passed as the date. A user edit there
         ' therefore overrides the received time.
@@ -1314,12 +1313,12 @@ Public Class frmGlobMail
                 If SetCheckMustFields(2) = False Then Me.Cursor = oldCursor : Exit Sub
                 If oai.TatFlag Then
                     If tatcmb.SelectedIndex = -1 Then
-                        DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
+                        DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, Descrtxt.Text, txttobox.Text, AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
                     Else
-                        DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
+                        DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, Descrtxt.Text, txttobox.Text, AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
                     End If
                 Else
-                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
+                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, Descrtxt.Text, txttobox.Text, AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
                 End If
             Else
                 If ImportAttchBtn.Checked Then
@@ -1333,15 +1332,15 @@ Public Class frmGlobMail
                     For i = 0 To oMI.Attachments.Count - 1
 
                         ' Reset per attachment so nothing carries over from the previous row.
-                        ' fileName ends up holding the document type (column 2), subject the
-                        ' description (column 6) and descr the recipient (column 5). They take
+                        ' docType ends up holding the document type (column 2), description the
+                        ' description (column 6) and toWhom the recipient (column 5). They take
                         ' the same argument positions as DocTypecmb, Descrtxt and txttobox in
                         ' the mail-only call.
-                        fileName = ""
-                        subjCode = ""
-                        tatSubjCode = ""
-                        subject = ""
-                        descr = ""
+                        docType = ""
+                        subjName = ""
+                        tatSubjName = ""
+                        description = ""
+                        toWhom = ""
                         If AttchDataGrid.Item(i, 0).ToString = "True" Then
                             'find file extension
                             For j = oMI.Attachments(i + 1).FileName.Length - 1 To 0 Step -1
@@ -1354,38 +1353,38 @@ Public Class frmGlobMail
                             ' A filled grid cell overrides the matching form field for this
                             ' attachment only. An empty cell falls back to the form value.
                             If AttchDataGrid.Item(i, 2).ToString <> "" Then
-                                fileName = AttchDataGrid.Item(i, 2).ToString()
+                                docType = AttchDataGrid.Item(i, 2).ToString()
                             Else
-                                fileName = DocTypecmb.Text
+                                docType = DocTypecmb.Text
                             End If
                             If AttchDataGrid.Item(i, 3).ToString <> "" Then
-                                subjCode = AttchDataGrid.Item(i, 3).ToString
+                                subjName = AttchDataGrid.Item(i, 3).ToString
                             Else
-                                subjCode = Subjectcmb.Text
+                                subjName = Subjectcmb.Text
                             End If
 
                             If AttchDataGrid.Item(i, 4).ToString <> "" Then
-                                tatSubjCode = AttchDataGrid.Item(i, 4).ToString
+                                tatSubjName = AttchDataGrid.Item(i, 4).ToString
                             Else
-                                tatSubjCode = TatSbjcmb.Text
+                                tatSubjName = TatSbjcmb.Text
                             End If
 
                             If AttchDataGrid.Item(i, 6).ToString <> "" Then
-                                subject = AttchDataGrid.Item(i, 6).ToString
+                                description = AttchDataGrid.Item(i, 6).ToString
                             Else
                                 ' When the row has no description, cbFileName makes the
                                 ' attachment's file name the description instead of Descrtxt.
                                 If cbFileName.Checked Then
-                                    subject = AttchDataGrid.Item(i, 1).ToString
+                                    description = AttchDataGrid.Item(i, 1).ToString
                                 Else
-                                    subject = Descrtxt.Text
+                                    description = Descrtxt.Text
                                 End If
                             End If
 
                             If AttchDataGrid.Item(i, 5).ToString <> "" Then
-                                descr = AttchDataGrid.Item(i, 5).ToString
+                                toWhom = AttchDataGrid.Item(i, 5).ToString
                             Else
-                                descr = txttobox.Text
+                                toWhom = txttobox.Text
                             End If
                             ' With sub-files enabled and one picked, the sub-file value from
                             ' tatcmb replaces the file number. Otherwise the file from Filecmb
@@ -1393,12 +1392,12 @@ Public Class frmGlobMail
                             If oai.TatFlag Then
                                 If tatcmb.SelectedIndex = -1 Then ' => you didn't choose a sub in the combo
 
-                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), CType(extension, String), CType(fileName, String), CType(subjCode, String), CType(tatSubjCode, String), CType(subject, String), CType(descr, String), AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
+                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), extension, docType, subjName, tatSubjName, description, toWhom, AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
                                 Else
-                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), CType(extension, String), CType(fileName, String), CType(subjCode, String), CType(tatSubjCode, String), CType(subject, String), CType(descr, String), AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
+                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), extension, docType, subjName, tatSubjName, description, toWhom, AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
                                 End If
                             Else
-                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), CType(extension, String), CType(fileName, String), CType(subjCode, String), CType(tatSubjCode, String), CType(subject, String), CType(descr, String), AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
+                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), extension, docType, subjName, tatSubjName, description, toWhom, AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
                             End If
                         End If
                     Next
@@ -1411,23 +1410,23 @@ Public Class frmGlobMail
 
                     If oai.TatFlag Then
                         If tatcmb.SelectedIndex = -1 Then
-                            DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
+                            DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, Descrtxt.Text, txttobox.Text, AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
                         Else
-                            DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
+                            DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, Descrtxt.Text, txttobox.Text, AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
                         End If
                     Else
-                        DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(Descrtxt.Text, String), CType(txttobox.Text, String), AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
+                        DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, Descrtxt.Text, txttobox.Text, AccountCmb.Text, 0, Date_18msk.CtlText.ToString())
                     End If
 
 
                     ' The mail was saved first with 0 in the index position. The attachments
                     ' follow with the same fallback rules as the attachments-only branch.
                     For i = 0 To oMI.Attachments.Count - 1
-                        fileName = ""
-                        subjCode = ""
-                        tatSubjCode = ""
-                        subject = ""
-                        descr = ""
+                        docType = ""
+                        subjName = ""
+                        tatSubjName = ""
+                        description = ""
+                        toWhom = ""
                         If AttchDataGrid.Item(i, 0).ToString = "True" Then
                             For j = oMI.Attachments(i + 1).FileName.Length - 1 To 0 Step -1
                                 extension = ""
@@ -1438,47 +1437,47 @@ Public Class frmGlobMail
                                 End If
                             Next
                             If AttchDataGrid.Item(i, 2).ToString <> "" Then
-                                fileName = AttchDataGrid.Item(i, 2).ToString()
+                                docType = AttchDataGrid.Item(i, 2).ToString()
                             Else
-                                fileName = DocTypecmb.Text
+                                docType = DocTypecmb.Text
                             End If
                             If AttchDataGrid.Item(i, 3).ToString <> "" Then
-                                subjCode = AttchDataGrid.Item(i, 3).ToString
+                                subjName = AttchDataGrid.Item(i, 3).ToString
                             Else
-                                subjCode = Subjectcmb.Text
+                                subjName = Subjectcmb.Text
                             End If
 
                             If AttchDataGrid.Item(i, 4).ToString <> "" Then
-                                tatSubjCode = AttchDataGrid.Item(i, 4).ToString
+                                tatSubjName = AttchDataGrid.Item(i, 4).ToString
                             Else
-                                tatSubjCode = TatSbjcmb.Text
+                                tatSubjName = TatSbjcmb.Text
                             End If
 
                             If AttchDataGrid.Item(i, 6).ToString <> "" Then
-                                subject = AttchDataGrid.Item(i, 6).ToString
+                                description = AttchDataGrid.Item(i, 6).ToString
                             Else
                                 If cbFileName.Checked Then
-                                    subject = AttchDataGrid.Item(i, 1).ToString
+                                    description = AttchDataGrid.Item(i, 1).ToString
                                 Else
-                                    subject = Descrtxt.Text
+                                    description = Descrtxt.Text
                                 End If
                             End If
 
                             If AttchDataGrid.Item(i, 5).ToString <> "" Then
-                                descr = AttchDataGrid.Item(i, 5).ToString
+                                toWhom = AttchDataGrid.Item(i, 5).ToString
                             Else
-                                descr = txttobox.Text
+                                toWhom = txttobox.Text
                             End If
                             If oai.TatFlag Then
                                 If tatcmb.SelectedIndex = -1 Then ' => you didn't choose a sub in the combo
 
-                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), CType(extension, String), CType(fileName, String), CType(subjCode, String), CType(tatSubjCode, String), CType(subject, String), CType(descr, String), AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
+                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), extension, docType, subjName, tatSubjName, description, toWhom, AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
                                 Else
-                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), CType(extension, String), CType(fileName, String), CType(subjCode, String), CType(tatSubjCode, String), CType(subject, String), CType(descr, String), AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
+                                    DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), extension, docType, subjName, tatSubjName, description, toWhom, AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
                                 End If
                             Else
 
-                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), CType(extension, String), CType(fileName, String), CType(subjCode, String), CType(tatSubjCode, String), CType(subject, String), CType(descr, String), AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
+                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), extension, docType, subjName, tatSubjName, description, toWhom, AccountCmb.Text, i + 1, Date_18msk.CtlText.ToString())
                             End If
                         End If
                     Next
@@ -1530,22 +1529,22 @@ Public Class frmGlobMail
                         oMI = itemSelected
                         ' Each mail is handed to DocData before its own SaveFileInMish call.
                         DocData.mailItemDD = oMI
-                        subject = "" : accountName = ""
+                        description = "" : senderName = ""
                         ' Each mail's subject and sender replace Descrtxt and txttobox, which
                         ' are disabled when several mails are selected. A missing or empty
                         ' subject falls back to a fixed placeholder text.
                         If oMI.Subject Is Nothing = False Then
                             If IsDBNull(oMI.Subject) = False Then
                                 If oMI.Subject.ToString <> "" Then
-                                    subject = oMI.Subject.ToString()
+                                    description = oMI.Subject.ToString()
                                 Else
-                                    subject = "אי-מייל"
+                                    description = "אי-מייל"
                                 End If
                             Else
-                                subject = "אי-מייל"
+                                description = "אי-מייל"
                             End If
                         Else
-                            subject = "אי-מייל"
+                            description = "אי-מייל"
                         End If
 
 
@@ -1554,28 +1553,28 @@ Public Class frmGlobMail
                         If oMI.SenderName Is Nothing = False Then
                             If IsDBNull(oMI.SenderName) = False Then
                                 If oMI.SenderName.ToString <> "" Then
-                                    accountName = oMI.SenderName.ToString()
+                                    senderName = oMI.SenderName.ToString()
                                 Else
-                                    accountName = AccountCmb.Text
+                                    senderName = AccountCmb.Text
                                 End If
                             Else
-                                accountName = AccountCmb.Text
+                                senderName = AccountCmb.Text
                             End If
                         Else
-                            accountName = AccountCmb.Text
+                            senderName = AccountCmb.Text
                         End If
 
                         If oai.TatFlag Then
                             If tatcmb.SelectedIndex = -1 Then
                                 ' The date comes from each mail's own ReceivedTime as
                                 ' dd/MM/yyyy, not from Date_18msk.
-                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(subject, String), CType(accountName, String), AccountCmb.Text, 0, Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString())
+                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, description, senderName, AccountCmb.Text, 0, Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString())
                             Else
-                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(subject, String), CType(accountName, String), AccountCmb.Text, 0, Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString())
+                                DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), tatcmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, description, senderName, AccountCmb.Text, 0, Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString())
                             End If
                         Else
 
-                            DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", CType(DocTypecmb.Text, String), CType(Subjectcmb.Text, String), CType(TatSbjcmb.Text, String), CType(subject, String), CType(accountName, String), AccountCmb.Text, 0, Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString())
+                            DocData.SaveFileInMish(Custcmb.SelectedValue.ToString(), Filecmb.SelectedValue.ToString(), "msg", DocTypecmb.Text, Subjectcmb.Text, TatSbjcmb.Text, description, senderName, AccountCmb.Text, 0, Format(oMI.ReceivedTime.Date, "dd/MM/yyyy").ToString())
                         End If
 
                         Try
@@ -1724,24 +1723,24 @@ Public Class frmGlobMail
     ''' </summary>
     Private Function CheckMustFieldsGrid() As Boolean
         Dim i As Int32
-        Dim fieldToCheck As String
+        Dim message As String
         Dim selectOne As Boolean = False
-        fieldToCheck = ""
+        message = ""
         CheckMustFieldsGrid = True
 
         Try
             If Custcmb.SelectedIndex = -1 Then
-                fieldToCheck = "לא נבחר לקוח"
+                message = "לא נבחר לקוח"
                 CheckMustFieldsGrid = False
                 Exit Try
             End If
             If Filecmb.SelectedIndex = -1 Then
-                fieldToCheck = "לא נבחר תיק"
+                message = "לא נבחר תיק"
                 CheckMustFieldsGrid = False
                 Exit Try
             End If
             If AccountCmb.SelectedIndex = -1 Then
-                fieldToCheck = "לא נבחר עובד"
+                message = "לא נבחר עובד"
                 CheckMustFieldsGrid = False
                 Exit Try
             End If
@@ -1753,7 +1752,7 @@ Public Class frmGlobMail
                     If lbltype.ForeColor.ToString = Color.Red.ToString Then
                         If AttchDataGrid.Item(i, 2).ToString = "" Then
                             If DocTypecmb.SelectedIndex = -1 Then
-                                fieldToCheck = "לא נבחר סוג מסמך"
+                                message = "לא נבחר סוג מסמך"
                                 CheckMustFieldsGrid = False
                                 Exit Try
 
@@ -1764,7 +1763,7 @@ Public Class frmGlobMail
                     If lblsubj.ForeColor.ToString = Color.Red.ToString Then
                         If AttchDataGrid.Item(i, 3).ToString = "" Then
                             If Subjectcmb.SelectedIndex = -1 Then
-                                fieldToCheck = "לא נבחר נושא מסמך"
+                                message = "לא נבחר נושא מסמך"
                                 CheckMustFieldsGrid = False
                                 Exit Try
 
@@ -1775,7 +1774,7 @@ Public Class frmGlobMail
                     If lblsubsubj.ForeColor.ToString = Color.Red.ToString Then
                         If AttchDataGrid.Item(i, 4).ToString = "" Then
                             If TatSbjcmb.SelectedIndex = -1 Then
-                                fieldToCheck = "לא נבחר תת נושא"
+                                message = "לא נבחר תת נושא"
                                 CheckMustFieldsGrid = False
                                 Exit Try
 
@@ -1786,7 +1785,7 @@ Public Class frmGlobMail
                     If lbldescr.ForeColor.ToString = Color.Red.ToString Then
                         If AttchDataGrid.Item(i, 6).ToString = "" Then
                             If Descrtxt.Text = "" Then
-                                fieldToCheck = "לא נבחר תאור"
+                                message = "לא נבחר תאור"
                                 CheckMustFieldsGrid = False
                                 Exit Try
 
@@ -1797,7 +1796,7 @@ Public Class frmGlobMail
                     If lblto.ForeColor.ToString = Color.Red.ToString Then
                         If AttchDataGrid.Item(i, 5).ToString = "" Then
                             If txttobox.Text = "" Then
-                                fieldToCheck = "לא נבחר נמען/שולח"
+                                message = "לא נבחר נמען/שולח"
                                 CheckMustFieldsGrid = False
                                 Exit Try
 
@@ -1809,7 +1808,7 @@ Public Class frmGlobMail
                 i = i + 1
             End While
             If selectOne = False Then
-                fieldToCheck = "לא נבחר קובץ ליבוא"
+                message = "לא נבחר קובץ ליבוא"
                 CheckMustFieldsGrid = False
                 Exit Try
             End If
@@ -1818,8 +1817,8 @@ Public Class frmGlobMail
         End Try
 
         ' Only the first failure is shown, because every check leaves the Try at once.
-        If fieldToCheck <> "" Then
-            MsgBox(fieldToCheck, MsgBoxStyle.Critical, "Contoso Software")
+        If message <> "" Then
+            MsgBox(message, MsgBoxStyle.Critical, "Contoso Software")
         End If
 
     End Function
@@ -1841,28 +1840,28 @@ Public Class frmGlobMail
         Try
 
 
-            Dim vari As Int32
+            Dim rowIndex As Int32
             If cbSelectAll.Checked Then
 
                 ' Rows 0 to n-2 take the new value and the last row the opposite one. With a
                 ' single attachment the loop never runs, and only row 0 is written.
-                For vari = 0 To numOfRowInGrid - 1 - 1
-                    Me.AttchDataGrid.Item(vari, 0) = True
-                    Me.datagridtextBox0.currentRow = vari
-                    Me.datagridtextBox0.oldRow = 0
+                For rowIndex = 0 To numOfRowInGrid - 1 - 1
+                    Me.AttchDataGrid.Item(rowIndex, 0) = True
+                    Me.datagridBoolColumn0.currentRow = rowIndex
+                    Me.datagridBoolColumn0.oldRow = 0
                 Next
                 Me.AttchDataGrid.Item(numOfRowInGrid - 1, 0) = False
-                Me.datagridtextBox0.currentRow = numOfRowInGrid - 1
-                Me.datagridtextBox0.oldRow = 0
+                Me.datagridBoolColumn0.currentRow = numOfRowInGrid - 1
+                Me.datagridBoolColumn0.oldRow = 0
             Else
-                For vari = 0 To numOfRowInGrid - 1 - 1
-                    Me.AttchDataGrid.Item(vari, 0) = False
-                    Me.datagridtextBox0.currentRow = vari
-                    Me.datagridtextBox0.oldRow = 0
+                For rowIndex = 0 To numOfRowInGrid - 1 - 1
+                    Me.AttchDataGrid.Item(rowIndex, 0) = False
+                    Me.datagridBoolColumn0.currentRow = rowIndex
+                    Me.datagridBoolColumn0.oldRow = 0
                 Next
                 Me.AttchDataGrid.Item(numOfRowInGrid - 1, 0) = True
-                Me.datagridtextBox0.currentRow = numOfRowInGrid - 1
-                Me.datagridtextBox0.oldRow = 0
+                Me.datagridBoolColumn0.currentRow = numOfRowInGrid - 1
+                Me.datagridBoolColumn0.oldRow = 0
             End If
             Me.AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
         Catch ex As Exception

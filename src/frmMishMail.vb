@@ -5,9 +5,9 @@ Public Class frmMishMail
 
 
     Private hitTestGrid As DataGrid.HitTestInfo
-    Private arrstr() As String
-    Private arrobj() As Object
-    Private numOfColInGrid As Integer
+    Private arrColNames() As String
+    Private arrRowValues() As Object
+    Private lastColInGrid As Integer
     Private numOfRowInGrid As Integer
 
     ' Create brushes and other objects used to draw.
@@ -40,7 +40,7 @@ Public Class frmMishMail
 
     Private TypeDoc() As String
     Private SubjDoc() As String
-    Private aBool As Boolean
+    Private mustFieldsMarked As Boolean
 
     Public Sub New()
         MyBase.New()
@@ -55,8 +55,8 @@ Public Class frmMishMail
     Private WithEvents dataTable As System.Data.DataTable
     Private WithEvents dtp As New DateTimePicker
     Private WithEvents txtbx As New TextBox
-    Private WithEvents datagridtextBox As DataGridEnableBoolColumn
-    Private WithEvents datagridtextBox0 As DataGridEnableBoolColumn
+    Private WithEvents datagridBoolColumn8 As DataGridEnableBoolColumn
+    Private WithEvents datagridBoolColumn0 As DataGridEnableBoolColumn
     Private WithEvents datagridtextBox1 As DataGridEnableTextBoxColumn
     Private WithEvents datagridtextBox2 As DataGridEnableTextBoxColumn
     Private WithEvents datagridtextBox3 As DataGridEnableTextBoxColumn
@@ -115,11 +115,11 @@ Public Class frmMishMail
     ''' that one failing read does not stop the rest of the load.
     ''' </summary>
     Private Sub dataLoad()
-        Dim i, j, numOfCol, oleIndex, icharStartMnt As Integer
+        Dim i, j, numOfCol, rowIndex, icharStartMnt As Integer
         Dim dblValue, dblCurrentvalue As Double
-        Dim currDate As New Date(3000, 1, 1)
+        Dim maxDate As New Date(3000, 1, 1)
         Dim lastDate As New Date
-        lastDate = currDate
+        lastDate = maxDate
 
         Try
             disabledBackBrush = New SolidBrush(System.Drawing.SystemColors.InactiveCaptionText)
@@ -144,13 +144,13 @@ Public Class frmMishMail
                         If first = True Then
                             ' Column 8 alternates True and False row by row, starting with True on
                             ' row 0. Every row starts unselected in column 0.
-                            arrobj = New Object() {False, oaiIW.thisMail.Attachments.Item(i + 1).FileName, "", "", "", "", "", "", True}
+                            arrRowValues = New Object() {False, oaiIW.thisMail.Attachments.Item(i + 1).FileName, "", "", "", "", "", "", True}
                             first = False
                         Else
-                            arrobj = New Object() {False, oaiIW.thisMail.Attachments.Item(i + 1).FileName, "", "", "", "", "", "", False}
+                            arrRowValues = New Object() {False, oaiIW.thisMail.Attachments.Item(i + 1).FileName, "", "", "", "", "", "", False}
                             first = True
                         End If
-                        dataTable.LoadDataRow(arrobj, True)
+                        dataTable.LoadDataRow(arrRowValues, True)
                         ' Only rows loaded here are clickable. MouseDown ignores rows at or past
                         ' numOfRowInGrid, such as the DataGrid's empty new-row line.
                         numOfRowInGrid = i + 1
@@ -201,7 +201,7 @@ Public Class frmMishMail
             ' A received time at or after year 3000 is treated as unset, and today's date is used
             ' instead. The mask gets a day-first, two-digit value, for example day 5 of month 3
             ' becomes 05/03/ followed by the four-digit year.
-            If (oaiIW.thisMail.ReceivedTime.ToString <> "") And (oaiIW.thisMail.ReceivedTime < currDate) Then
+            If (oaiIW.thisMail.ReceivedTime.ToString <> "") And (oaiIW.thisMail.ReceivedTime < maxDate) Then
                 Me.Date_18msk.CtlText = Format(oaiIW.thisMail.ReceivedTime.Date, "dd/MM/yyyy").ToString()
             Else
                 Me.Date_18msk.CtlText = Format(Now, "dd/MM/yyyy").ToString()
@@ -211,7 +211,7 @@ Public Class frmMishMail
         End Try
         ' This only colours the required labels and shows no message. CheckMustFieldsGrid later
         ' reads those colours.
-        aBool = SetCheckMustFields(1)
+        mustFieldsMarked = SetCheckMustFields(1)
         Dim index As Integer
         Try
             AccountCmb.DataSource = Nothing
@@ -229,9 +229,9 @@ Public Class frmMishMail
                     ' The combo preselects the row whose Account_No matches oai.currAccountNo. If
                     ' none matches, index stays 0 and the first employee is selected.
                     If accountRs.Fields("Account_No").Value.ToString() = oai.currAccountNo Then
-                        index = oleIndex
+                        index = rowIndex
                     End If
-                    oleIndex = oleIndex + 1
+                    rowIndex = rowIndex + 1
                     accountRs.MoveNext()
                 End While
                 Me.AccountCmb.DataSource = arrAccount
@@ -370,7 +370,7 @@ Public Class frmMishMail
 
     Private Sub Custcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Custcmb.KeyDown
         custRs = New ADODB.RecordsetClass
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             e.SuppressKeyPress = True
             ' Typing a customer search returns to customer-first mode.
             If Me.searchPos.Checked = True Then Me.searchPos.Checked = False
@@ -495,7 +495,7 @@ Public Class frmMishMail
 
     Private Sub Filecmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filecmb.KeyDown
         fileRs = New ADODB.RecordsetClass
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             e.SuppressKeyPress = True
             ' Enter on an already selected file only moves focus; it does not run the query again.
             ' Focus goes to the sub-case list when sub-cases are on.
@@ -721,7 +721,7 @@ Public Class frmMishMail
 
     Private Sub tatcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tatcmb.KeyDown
         tatRs = New ADODB.RecordsetClass
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             e.SuppressKeyPress = True
             Try
                 Me.tatcmb.DataSource = Nothing
@@ -766,18 +766,17 @@ Public Class frmMishMail
         Dim boolColumn As DataGridEnableBoolColumn
         Dim columnX As DataColumn = Nothing
         Dim i As Integer
-        Dim columnstring As String
         Dim gridStyle As New DataGridTableStyle
         ' Column layout, which the index-based code below depends on: 0 select flag, 1 attachment
         ' file name, 2 document type, 3 subject, 4 sub-subject, 5 recipient, 6 description, 7
         ' SubjCode, 8 z. Mapping names equal these header texts, and BoolValueChanged looks up
         ' column 0 by its literal header.
-        arrstr = New String() {"בחר", "שם קובץ מצורף", "סוג מסמך", "נושא", "תת נושא", "שם נמען", "תאור", "SubjCode", "z"}
+        arrColNames = New String() {"בחר", "שם קובץ מצורף", "סוג מסמך", "נושא", "תת נושא", "שם נמען", "תאור", "SubjCode", "z"}
         dataTable = New DataTable("atachments")
 
         boolColumn = New DataGridEnableBoolColumn(0, AttchDataGrid)
-        boolColumn.HeaderText = arrstr(0)
-        boolColumn.MappingName = arrstr(0)
+        boolColumn.HeaderText = arrColNames(0)
+        boolColumn.MappingName = arrColNames(0)
         boolColumn.Width = 50
         AddHandler boolColumn.SetCellFormat, AddressOf SetCellFormat
         AddHandler boolColumn.CheckCellEnabled, AddressOf SetEnableValues
@@ -786,8 +785,8 @@ Public Class frmMishMail
 
         For i = 1 To 7
             textColumn = New DataGridEnableTextBoxColumn(i, AttchDataGrid)
-            textColumn.HeaderText = arrstr(i)
-            textColumn.MappingName = arrstr(i)
+            textColumn.HeaderText = arrColNames(i)
+            textColumn.MappingName = arrColNames(i)
             If i = 6 Then
                 textColumn.Width = 220
             ElseIf i = 7 Then
@@ -802,35 +801,33 @@ Public Class frmMishMail
         Next i
 
         boolColumn = New DataGridEnableBoolColumn(8, AttchDataGrid)
-        boolColumn.HeaderText = arrstr(8)
-        boolColumn.MappingName = arrstr(8)
+        boolColumn.HeaderText = arrColNames(8)
+        boolColumn.MappingName = arrColNames(8)
         boolColumn.Width = 0
         AddHandler boolColumn.SetCellFormat, AddressOf SetCellFormat
         AddHandler boolColumn.CheckCellEnabled, AddressOf SetEnableValues
         AddHandler boolColumn.BoolValueChanged, AddressOf SetBoolValues
         gridStyle.GridColumnStyles.Add(boolColumn)
 
-        columnstring = arrstr(0)
-        columnX = New DataColumn(columnstring)
+        columnX = New DataColumn(arrColNames(0))
         columnX.DataType = Type.GetType("System.Boolean")
         columnX.DefaultValue = False
         dataTable.Columns.Add(columnX)
 
         For i = 1 To 7
-            columnstring = arrstr(i)
-            columnX = New DataColumn(columnstring)
+            columnX = New DataColumn(arrColNames(i))
             columnX.DataType = Type.GetType("System.String")
             columnX.DefaultValue = ""
             dataTable.Columns.Add(columnX)
         Next
 
-        columnX = New DataColumn(arrstr(8))
+        columnX = New DataColumn(arrColNames(8))
         columnX.DataType = Type.GetType("System.Boolean")
         columnX.DefaultValue = False
         dataTable.Columns.Add(columnX)
         ' This is the index of the last column (8), not a count. MouseDown rejects clicks with a
         ' column greater than this value.
-        numOfColInGrid = 8
+        lastColInGrid = 8
         AttchDataGrid.DataSource = dataTable
 
         If Not AttchDataGrid.TableStyles.Contains("atachments") Then
@@ -842,8 +839,8 @@ Public Class frmMishMail
             gridStyle.PreferredRowHeight = 22
             AttchDataGrid.BackgroundColor = System.Drawing.Color.White
         End If
-        datagridtextBox0 = AttchDataGrid.TableStyles(0).GridColumnStyles(0)
-        AddHandler datagridtextBox0.BoolValueChanged, AddressOf SetBoolValues
+        datagridBoolColumn0 = AttchDataGrid.TableStyles(0).GridColumnStyles(0)
+        AddHandler datagridBoolColumn0.BoolValueChanged, AddressOf SetBoolValues
         datagridtextBox1 = AttchDataGrid.TableStyles(0).GridColumnStyles(1)
         datagridtextBox2 = AttchDataGrid.TableStyles(0).GridColumnStyles(2)
         datagridtextBox3 = AttchDataGrid.TableStyles(0).GridColumnStyles(3)
@@ -851,8 +848,8 @@ Public Class frmMishMail
         datagridtextBox5 = AttchDataGrid.TableStyles(0).GridColumnStyles(5)
         datagridtextBox6 = AttchDataGrid.TableStyles(0).GridColumnStyles(6)
         datagridtextBox7 = AttchDataGrid.TableStyles(0).GridColumnStyles(7)
-        datagridtextBox = AttchDataGrid.TableStyles(0).GridColumnStyles(8)
-        AddHandler datagridtextBox0.BoolValueChanged, AddressOf SetBoolValues
+        datagridBoolColumn8 = AttchDataGrid.TableStyles(0).GridColumnStyles(8)
+        AddHandler datagridBoolColumn0.BoolValueChanged, AddressOf SetBoolValues
     End Sub
 
     Private Sub AttchDataGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AttchDataGrid.MouseDown
@@ -861,12 +858,12 @@ Public Class frmMishMail
             If Not hitTestGrid Is Nothing Then
                 ' Clicks outside the loaded cells are ignored. In mail-only mode the grid cannot
                 ' be edited at all, and column 1, the file name, is never editable.
-                If hitTestGrid.Column < 0 Or hitTestGrid.Column > numOfColInGrid Or hitTestGrid.Row < 0 Or hitTestGrid.Row > numOfRowInGrid - 1 Then Exit Sub
+                If hitTestGrid.Column < 0 Or hitTestGrid.Column > lastColInGrid Or hitTestGrid.Row < 0 Or hitTestGrid.Row > numOfRowInGrid - 1 Then Exit Sub
                 If ImportMailBtn.Checked = True Then
                     Exit Sub
                 ElseIf hitTestGrid.Column = 0 Then
-                    datagridtextBox0.oldRow = 0
-                    datagridtextBox0.currentRow = hitTestGrid.Row
+                    datagridBoolColumn0.oldRow = 0
+                    datagridBoolColumn0.currentRow = hitTestGrid.Row
                     AttchDataGrid.Select(hitTestGrid.Row)
                 ElseIf hitTestGrid.Column = 1 Then
                     Exit Sub
@@ -1034,12 +1031,12 @@ Public Class frmMishMail
                 ' resulting exception.
                 For i = 0 To numOfRowInGrid - 2
                     AttchDataGrid.Item(i, 0) = False
-                    datagridtextBox0.currentRow = i
-                    datagridtextBox0.oldRow = 0
+                    datagridBoolColumn0.currentRow = i
+                    datagridBoolColumn0.oldRow = 0
                 Next
                 AttchDataGrid.Item(numOfRowInGrid - 1, 0) = True
-                datagridtextBox0.currentRow = numOfRowInGrid - 1
-                datagridtextBox0.oldRow = 0
+                datagridBoolColumn0.currentRow = numOfRowInGrid - 1
+                datagridBoolColumn0.oldRow = 0
             End If
             AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
         Catch exp As Exception
@@ -1072,8 +1069,8 @@ Public Class frmMishMail
 
         DocData.oai = oai
         DocData.mailItemDD = oaiIW.thisMail
-        Dim sourcefile, fileName, fileExtention As String
-        Dim ind, indr As Integer
+        Dim docType, subject, fileExtention As String
+        Dim ind, charPos As Integer
         Dim myCursor As System.Windows.Forms.Cursor = Me.Cursor
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         If Me.ImportMailBtn.Checked = True Then
@@ -1104,32 +1101,32 @@ Public Class frmMishMail
                 Exit Sub
             Else
                 For ind = 0 To oaiIW.thisMail.Attachments.Count - 1
-                    sourcefile = ""
-                    fileName = ""
+                    docType = ""
+                    subject = ""
                     Dim subSubject As String = ""
-                    Dim arcName As String = ""
+                    Dim toWhom As String = ""
                     Dim descr1 As String = ""
                     If AttchDataGrid.Item(ind, 0).ToString = "True" Then
                         ' The extension is the text after the last dot, for example
                         ' "report.v2.pdf" gives "pdf". A name without a dot gives "".
-                        For indr = (oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1) To 0 Step -1
+                        For charPos = (oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1) To 0 Step -1
                             fileExtention = ""
-                            If oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(indr, 1) = "." Then
-                                fileExtention = oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(indr + 1, oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1 - indr)
+                            If oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(charPos, 1) = "." Then
+                                fileExtention = oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(charPos + 1, oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1 - charPos)
                                 Exit For
                             End If
                         Next
                         ' A blank grid cell falls back to the matching form-level field, so one
                         ' form value can cover every attachment selected without its own value.
                         If AttchDataGrid.Item(ind, 2).ToString <> "" Then
-                            sourcefile = AttchDataGrid.Item(ind, 2).ToString
+                            docType = AttchDataGrid.Item(ind, 2).ToString
                         Else
-                            sourcefile = Me.DocTypecmb.Text
+                            docType = Me.DocTypecmb.Text
                         End If
                         If AttchDataGrid.Item(ind, 3).ToString <> "" Then
-                            fileName = AttchDataGrid.Item(ind, 3).ToString
+                            subject = AttchDataGrid.Item(ind, 3).ToString
                         Else
-                            fileName = Me.Subjectcmb.Text
+                            subject = Me.Subjectcmb.Text
                         End If
                         If AttchDataGrid.Item(ind, 4).ToString <> "" Then
                             subSubject = AttchDataGrid.Item(ind, 4).ToString
@@ -1149,19 +1146,19 @@ Public Class frmMishMail
                             End If
                         End If
                         If AttchDataGrid.Item(ind, 5).ToString <> "" Then
-                            arcName = AttchDataGrid.Item(ind, 5).ToString
+                            toWhom = AttchDataGrid.Item(ind, 5).ToString
                         Else
-                            arcName = Me.txttobox.Text
+                            toWhom = Me.txttobox.Text
                         End If
 
                         If oai.TatFlag = True Then
                             If Me.tatcmb.SelectedIndex = -1 Then
-                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, sourcefile, fileName, subSubject, descr1, arcName, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
+                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, docType, subject, subSubject, descr1, toWhom, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
                             Else
-                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.tatcmb.SelectedValue.ToString, fileExtention, sourcefile, fileName, subSubject, descr1, arcName, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
+                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.tatcmb.SelectedValue.ToString, fileExtention, docType, subject, subSubject, descr1, toWhom, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
                             End If
                         Else
-                            DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, sourcefile, fileName, subSubject, descr1, arcName, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
+                            DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, docType, subject, subSubject, descr1, toWhom, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
                         End If
                     End If
                 Next
@@ -1189,28 +1186,28 @@ Public Class frmMishMail
                 ' Attachments are saved after the message, one call per selected row, in
                 ' attachment order.
                 For ind = 0 To oaiIW.thisMail.Attachments.Count - 1
-                    sourcefile = ""
-                    fileName = ""
+                    docType = ""
+                    subject = ""
                     Dim subSubject As String = ""
-                    Dim arcName As String = ""
+                    Dim toWhom As String = ""
                     Dim descr1 As String = ""
                     If AttchDataGrid.Item(ind, 0).ToString = "True" Then
-                        For indr = (oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1) To 0 Step -1
+                        For charPos = (oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1) To 0 Step -1
                             fileExtention = ""
-                            If oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(indr, 1) = "." Then
-                                fileExtention = oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(indr + 1, oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1 - indr)
+                            If oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(charPos, 1) = "." Then
+                                fileExtention = oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Substring(charPos + 1, oaiIW.thisMail.Attachments.Item(ind + 1).FileName.Length - 1 - charPos)
                                 Exit For
                             End If
                         Next
                         If AttchDataGrid.Item(ind, 2).ToString <> "" Then
-                            sourcefile = AttchDataGrid.Item(ind, 2).ToString
+                            docType = AttchDataGrid.Item(ind, 2).ToString
                         Else
-                            sourcefile = Me.DocTypecmb.Text
+                            docType = Me.DocTypecmb.Text
                         End If
                         If AttchDataGrid.Item(ind, 3).ToString <> "" Then
-                            fileName = AttchDataGrid.Item(ind, 3).ToString
+                            subject = AttchDataGrid.Item(ind, 3).ToString
                         Else
-                            fileName = Me.Subjectcmb.Text
+                            subject = Me.Subjectcmb.Text
                         End If
                         If AttchDataGrid.Item(ind, 4).ToString <> "" Then
                             subSubject = AttchDataGrid.Item(ind, 4).ToString
@@ -1227,19 +1224,19 @@ Public Class frmMishMail
                             End If
                         End If
                         If AttchDataGrid.Item(ind, 5).ToString <> "" Then
-                            arcName = AttchDataGrid.Item(ind, 5).ToString
+                            toWhom = AttchDataGrid.Item(ind, 5).ToString
                         Else
-                            arcName = Me.txttobox.Text
+                            toWhom = Me.txttobox.Text
                         End If
 
                         If oai.TatFlag = True Then
                             If Me.tatcmb.SelectedIndex = -1 Then
-                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, sourcefile, fileName, subSubject, descr1, arcName, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
+                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, docType, subject, subSubject, descr1, toWhom, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
                             Else
-                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.tatcmb.SelectedValue.ToString, fileExtention, sourcefile, fileName, subSubject, descr1, arcName, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
+                                DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.tatcmb.SelectedValue.ToString, fileExtention, docType, subject, subSubject, descr1, toWhom, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
                             End If
                         Else
-                            DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, sourcefile, fileName, subSubject, descr1, arcName, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
+                            DocData.SaveFileInMish(Me.Custcmb.SelectedValue.ToString, Me.Filecmb.SelectedValue.ToString, fileExtention, docType, subject, subSubject, descr1, toWhom, Me.AccountCmb.Text, ind + 1, Me.Date_18msk.CtlText.ToString)
                         End If
                     End If
                 Next
@@ -1290,7 +1287,7 @@ Public Class frmMishMail
 
     Private Sub BoolValueChanged(ByVal sender As System.Object, ByVal e As BoolValueChangedEventArgs)
         Try
-            ' The select column is found by its header text, so this literal must match arrstr(0)
+            ' The select column is found by its header text, so this literal must match arrColNames(0)
             ' in CreateGrid.
             AttchDataGrid.EndEdit(Me.AttchDataGrid.TableStyles(0).GridColumnStyles("בחר"), e.Row, False)
             RefreshRow(e.Row)
@@ -1374,7 +1371,7 @@ Public Class frmMishMail
     ''' </summary>
     Private Function CheckMustFieldsGrid() As Boolean
         Dim i As Integer = 0
-        Dim flag As Boolean = False
+        Dim anyRowSelected As Boolean = False
         Dim msg As String = ""
         Dim returnVal As Boolean = True
 
@@ -1392,7 +1389,7 @@ Public Class frmMishMail
 
                 While i < Me.numOfRowInGrid
                     If Me.AttchDataGrid.Item(i, 0).ToString = "True" Then
-                        flag = True
+                        anyRowSelected = True
                         ' A field counts as required here only if SetCheckMustFields(1) turned its
                         ' label red, so the label colour is the flag. Changing these label colours
                         ' elsewhere changes which grid fields are enforced.
@@ -1447,9 +1444,9 @@ Public Class frmMishMail
                     End If
                     i = i + 1
                 End While
-                ' flag is set only by a row whose select cell reads "True", so an empty selection
+                ' anyRowSelected is set only by a row whose select cell reads "True", so an empty selection
                 ' is rejected here.
-                If flag = False Then
+                If anyRowSelected = False Then
                     msg = "לא נבחר קובץ ליבוא"
                     returnVal = False
                 End If
@@ -1479,22 +1476,22 @@ Public Class frmMishMail
             If cbSelectAll.Checked = True Then
                 For i = 0 To numOfRowInGrid - 2
                     AttchDataGrid.Item(i, 0) = True
-                    datagridtextBox0.currentRow = i
-                    datagridtextBox0.oldRow = 0
+                    datagridBoolColumn0.currentRow = i
+                    datagridBoolColumn0.oldRow = 0
                 Next
                 AttchDataGrid.Item(numOfRowInGrid - 1, 0) = False
-                datagridtextBox0.currentRow = numOfRowInGrid - 1
-                datagridtextBox0.oldRow = 0
+                datagridBoolColumn0.currentRow = numOfRowInGrid - 1
+                datagridBoolColumn0.oldRow = 0
 
             ElseIf cbSelectAll.Checked = False Then
                 For i = 0 To numOfRowInGrid - 2
                     AttchDataGrid.Item(i, 0) = False
-                    datagridtextBox0.currentRow = i
-                    datagridtextBox0.oldRow = 0
+                    datagridBoolColumn0.currentRow = i
+                    datagridBoolColumn0.oldRow = 0
                 Next
                 AttchDataGrid.Item(numOfRowInGrid - 1, 0) = True
-                datagridtextBox0.currentRow = numOfRowInGrid - 1
-                datagridtextBox0.oldRow = 0
+                datagridBoolColumn0.currentRow = numOfRowInGrid - 1
+                datagridBoolColumn0.oldRow = 0
             End If
             AttchDataGrid.Refresh() ' paints now, so the armed last row flips before a Save
 
@@ -1505,7 +1502,7 @@ Public Class frmMishMail
 
     Private Sub FileBimshTB_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FileBimshTB.KeyDown
         fileRs = New ADODB.RecordsetClass
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ' The search starts from the file side, so the chosen file fills the customer in
             ' Filecmb_SelectedIndexChanged.
             Me.searchPos.Checked = True

@@ -7,15 +7,15 @@ Imports ADODB
 Public Class frmMishMailAdd
 
     Private hitTestGrid As DataGrid.HitTestInfo
-    Dim arrstr() As String
-    Dim arrobj() As Object
+    Dim arrColNames() As String
+    Dim arrRowValues() As Object
     Dim numOfColInGrid As Double
     Dim numOfRowInGrid As Double
     Private WithEvents dataTable As System.Data.DataTable
     Private WithEvents dtp As New DateTimePicker
     Private WithEvents txtbx As New System.Windows.Forms.TextBox
-    Private WithEvents datagridtextBox As DataGridEnableBoolColumn
-    Private WithEvents datagridtextBox0 As DataGridEnableBoolColumn
+    Private WithEvents datagridBoolColumn10 As DataGridEnableBoolColumn
+    Private WithEvents datagridBoolColumn0 As DataGridEnableBoolColumn
     Private WithEvents datagridtextBox1 As DataGridEnableTextBoxColumn
     Private WithEvents datagridtextBox2 As DataGridEnableTextBoxColumn
     Private WithEvents datagridtextBox3 As DataGridEnableTextBoxColumn
@@ -108,7 +108,7 @@ Public Class frmMishMailAdd
     Private Sub Custcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Custcmb.KeyDown
         custRs = New ADODB.Recordset
         Dim sql As String
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             e.SuppressKeyPress = True
             ' Enter with an item already chosen only moves on to the file box. Enter with free
             ' text runs a search.
@@ -223,7 +223,7 @@ Public Class frmMishMailAdd
     Private Sub Filecmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filecmb.KeyDown
         fileRs = New ADODB.Recordset
         Dim sql As String
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             e.SuppressKeyPress = True
             If Filecmb.SelectedIndex > -1 Then
                 If oai.TatFlag = True Then
@@ -484,7 +484,7 @@ Public Class frmMishMailAdd
     Private Sub tatcmb_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tatcmb.KeyDown
         tatRs = New ADODB.Recordset
         Dim sql As String
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             e.SuppressKeyPress = True
 
             Try
@@ -544,19 +544,19 @@ Public Class frmMishMailAdd
             ' Column order is fixed: Button2 reads the tick at index 0, the description at 4 and
             ' the path at 9, and the colour flag is at 10. The names double as DataColumn names
             ' and MappingNames.
-            arrstr = New String() {"צרף", "תאריך", "סימוכין", "סוג מסמך", "תאור", "נמען", "נושא", "תת נושא", "עובד", "קובץ", "צבע"}
+            arrColNames = New String() {"צרף", "תאריך", "סימוכין", "סוג מסמך", "תאור", "נמען", "נושא", "תת נושא", "עובד", "קובץ", "צבע"}
             dataTable = New System.Data.DataTable("atachments")
-            dataColumn = New System.Data.DataColumn(arrstr(0))
+            dataColumn = New System.Data.DataColumn(arrColNames(0))
             dataColumn.DataType = System.Type.GetType("System.Boolean")
             dataColumn.DefaultValue = False
             dataTable.Columns.Add(dataColumn)
             For colcount = 1 To 9
-                dataColumn = New System.Data.DataColumn(arrstr(colcount))
+                dataColumn = New System.Data.DataColumn(arrColNames(colcount))
                 dataColumn.DataType = System.Type.GetType("System.String")
                 dataColumn.DefaultValue = ""
                 dataTable.Columns.Add(dataColumn)
             Next
-            dataColumn = New System.Data.DataColumn(arrstr(10))
+            dataColumn = New System.Data.DataColumn(arrColNames(10))
             dataColumn.DataType = System.Type.GetType("System.Boolean")
             dataColumn.DefaultValue = False
             dataTable.Columns.Add(dataColumn)
@@ -567,8 +567,8 @@ Public Class frmMishMailAdd
             dgDocs.DataSource = Me.dataTable
             ' בחר
             Dim BoolColumnStyle As DataGridEnableBoolColumn = New DataGridEnableBoolColumn(0, Me.dgDocs)
-            BoolColumnStyle.HeaderText = arrstr(0)
-            BoolColumnStyle.MappingName = arrstr(0)
+            BoolColumnStyle.HeaderText = arrColNames(0)
+            BoolColumnStyle.MappingName = arrColNames(0)
             BoolColumnStyle.Width = 40
             AddHandler BoolColumnStyle.SetCellFormat, AddressOf SetCellFormat
             AddHandler BoolColumnStyle.CheckCellEnabled, AddressOf SetEnableValues
@@ -577,8 +577,8 @@ Public Class frmMishMailAdd
             tableStyle.GridColumnStyles.Add(BoolColumnStyle)
             For colcount = 1 To 9
                 Dim textColumnStyle As DataGridEnableTextBoxColumn = New DataGridEnableTextBoxColumn(colcount, Me.dgDocs)
-                textColumnStyle.HeaderText = arrstr(colcount)
-                textColumnStyle.MappingName = arrstr(colcount)
+                textColumnStyle.HeaderText = arrColNames(colcount)
+                textColumnStyle.MappingName = arrColNames(colcount)
                 If colcount = 4 Then 'תאור
                     textColumnStyle.Width = 180
                 ElseIf colcount = 9 Then 'file
@@ -593,8 +593,8 @@ Public Class frmMishMailAdd
                 tableStyle.GridColumnStyles.Add(textColumnStyle)
             Next
             BoolColumnStyle = New DataGridEnableBoolColumn(10, Me.dgDocs)
-            BoolColumnStyle.HeaderText = arrstr(10)
-            BoolColumnStyle.MappingName = arrstr(10)
+            BoolColumnStyle.HeaderText = arrColNames(10)
+            BoolColumnStyle.MappingName = arrColNames(10)
             ' The alternating colour flag is hidden at width 0.
             BoolColumnStyle.Width = 0
             AddHandler BoolColumnStyle.SetCellFormat, AddressOf SetCellFormat
@@ -612,8 +612,8 @@ Public Class frmMishMailAdd
             MsgBox("create grid " & Err.Description)
         End Try
         Try
-            datagridtextBox0 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(0), DataGridEnableBoolColumn)
-            AddHandler datagridtextBox0.BoolValueChanged, AddressOf SetBoolValues
+            datagridBoolColumn0 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(0), DataGridEnableBoolColumn)
+            AddHandler datagridBoolColumn0.BoolValueChanged, AddressOf SetBoolValues
             datagridtextBox1 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(1), DataGridEnableTextBoxColumn)
             datagridtextBox2 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(2), DataGridEnableTextBoxColumn)
             datagridtextBox3 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(3), DataGridEnableTextBoxColumn)
@@ -623,8 +623,8 @@ Public Class frmMishMailAdd
             datagridtextBox7 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(7), DataGridEnableTextBoxColumn)
             datagridtextBox8 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(8), DataGridEnableTextBoxColumn)
             datagridtextBox9 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(9), DataGridEnableTextBoxColumn)
-            datagridtextBox = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(10), DataGridEnableBoolColumn)
-            AddHandler datagridtextBox0.BoolValueChanged, AddressOf SetBoolValues
+            datagridBoolColumn10 = DirectCast(dgDocs.TableStyles(0).GridColumnStyles(10), DataGridEnableBoolColumn)
+            AddHandler datagridBoolColumn0.BoolValueChanged, AddressOf SetBoolValues
         Catch ex As Exception
             MsgBox("create grid 1" & Err.Description)
         End Try
@@ -678,7 +678,7 @@ Public Class frmMishMailAdd
                     k = 8
                     ' New020_3 = "1" in oai.dcfn means stored locations are relative and get
                     ' win4groupdir in front of them.
-                    If CType(oai.dcfn.Fields("New020_3").Value.ToString, String) = "1" Then
+                    If oai.dcfn.Fields("New020_3").Value.ToString = "1" Then
                         k = 9
                         strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "")
                         k = 11
@@ -690,9 +690,9 @@ Public Class frmMishMailAdd
                     k = 14
                 Else
                     k = 15
-                    If CType(oai.dcfn.Fields("New020_3").Value.ToString, String) = "1" Then
+                    If oai.dcfn.Fields("New020_3").Value.ToString = "1" Then
                         k = 16
-                        If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
+                        If docRs.Fields("VersionNo").Value.ToString = "0" Then
                             k = 17
                             strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                             k = 18
@@ -704,9 +704,9 @@ Public Class frmMishMailAdd
                             strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & docRs.Fields("VersionNo").Value.ToString & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                             k = 20
                         End If
-                    ElseIf CType(oai.dcfn.Fields("Office_Name").Value.ToString, String).StartsWith("ב. פלוני ואלמוני", StringComparison.Ordinal) Then
+                    ElseIf oai.dcfn.Fields("Office_Name").Value.ToString.StartsWith("ב. פלוני ואלמוני", StringComparison.Ordinal) Then
                         k = 21
-                        If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
+                        If docRs.Fields("VersionNo").Value.ToString = "0" Then
                             k = 22
                             ' For offices whose Office_Name starts with the prefix checked above,
                             ' the first 7 characters of Location are replaced by the drive letter
@@ -724,7 +724,7 @@ Public Class frmMishMailAdd
 
                     Else
                         k = 26
-                        If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
+                        If docRs.Fields("VersionNo").Value.ToString = "0" Then
                             k = 27
                             strFileName = nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                             k = 28
@@ -741,19 +741,19 @@ Public Class frmMishMailAdd
                 ' 2, 4 are False). The flag toggles after every row.
                 If frstRow Then
                     k = 34
-                    arrobj = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
+                    arrRowValues = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
                     nz(docRs.Fields("DoC_Subject").Value.ToString, ""), nz(docRs.Fields("DocSubsubject").Value.ToString, ""), nz(docRs.Fields("AttorneyName").Value.ToString, ""), strFileName, False}
                     k = 35
                     frstRow = False
                 Else
                     k = 36
-                    arrobj = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
+                    arrRowValues = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
                     nz(docRs.Fields("DoC_Subject").Value.ToString, ""), nz(docRs.Fields("DocSubsubject").Value.ToString, ""), nz(docRs.Fields("AttorneyName").Value.ToString, ""), strFileName, True}
                     k = 37
                     frstRow = True
                 End If
                 k = 38
-                dataTable.LoadDataRow(arrobj, True)
+                dataTable.LoadDataRow(arrRowValues, True)
                 k = 39
                 rowCount += 1
                 k = 40
@@ -821,9 +821,8 @@ L0:
             ' Invalidates from the right edge of the row's first cell across the grid's width, so
             ' the rest of the row repaints.
             rowBounds = Me.dgDocs.GetCellBounds(row, 0)
-            Dim x As Rectangle = New Rectangle(rowBounds.Right, _
+            rowBounds = New Rectangle(rowBounds.Right, _
                     rowBounds.Top, Me.dgDocs.Width, rowBounds.Height)
-            rowBounds = x
             Me.dgDocs.Invalidate(rowBounds)
         Catch ex As Exception
             MsgBox(Err.Description & "RefreshRow")
@@ -844,8 +843,8 @@ L0:
                 ' A click in the tick column hands the clicked row to that column style and
                 ' selects the row.
                 If hitTestGrid.Column = 0 Then
-                    Me.datagridtextBox0.oldRow = 0
-                    Me.datagridtextBox0.currentRow = hitTestGrid.Row
+                    Me.datagridBoolColumn0.oldRow = 0
+                    Me.datagridBoolColumn0.currentRow = hitTestGrid.Row
                     Me.dgDocs.Select(hitTestGrid.Row)
                 End If
             End If
@@ -1178,19 +1177,19 @@ L0:
                 If nz(docRs.Fields("InsSimuchin").Value.ToString, "") = "P" Then
                     ' As in setDocsList, a "P" row's path is Location, with win4groupdir in front
                     ' when New020_3 is "1".
-                    If CType(oai.dcfn.Fields("New020_3").Value.ToString, String) = "1" Then
+                    If oai.dcfn.Fields("New020_3").Value.ToString = "1" Then
                         strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "")
                     Else
                         strFileName = nz(docRs.Fields("Location").Value.ToString, "")
                     End If
-                ElseIf CType(oai.dcfn.Fields("New020_3").Value.ToString, String) = "1" Then
-                    If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
+                ElseIf oai.dcfn.Fields("New020_3").Value.ToString = "1" Then
+                    If docRs.Fields("VersionNo").Value.ToString = "0" Then
                         strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                     Else
                         strFileName = oai.win4groupdir & nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & docRs.Fields("VersionNo").Value.ToString & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                     End If
-                ElseIf CType(oai.dcfn.Fields("Office_Name").Value.ToString, String).StartsWith("ב. פלוני ואלמוני", StringComparison.Ordinal) Then
-                    If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
+                ElseIf oai.dcfn.Fields("Office_Name").Value.ToString.StartsWith("ב. פלוני ואלמוני", StringComparison.Ordinal) Then
+                    If docRs.Fields("VersionNo").Value.ToString = "0" Then
                         ' Same drive-letter rewrite as in setDocsList. The first 7 characters of
                         ' Location are dropped and the drive letter of win4groupdir plus ":" is
                         ' put in front.
@@ -1200,7 +1199,7 @@ L0:
                     End If
 
                 Else
-                    If CType(docRs.Fields("VersionNo").Value.ToString, String) = "0" Then
+                    If docRs.Fields("VersionNo").Value.ToString = "0" Then
                         strFileName = nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & "." & nz(docRs.Fields("extantion").Value.ToString, "")
                     Else
                         strFileName = nz(docRs.Fields("Location").Value.ToString, "") & "\" & nz(docRs.Fields("Doc_No").Value.ToString, "") & docRs.Fields("VersionNo").Value.ToString & "." & nz(docRs.Fields("extantion").Value.ToString, "")
@@ -1209,15 +1208,15 @@ L0:
                 ' Same alternating colour flag as setDocsList: first row False, then it toggles
                 ' every row.
                 If frstRow Then
-                    arrobj = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
+                    arrRowValues = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
                     nz(docRs.Fields("DoC_Subject").Value.ToString, ""), nz(docRs.Fields("DocSubsubject").Value.ToString, ""), nz(docRs.Fields("AttorneyName").Value.ToString, ""), strFileName, False}
                     frstRow = False
                 Else
-                    arrobj = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
+                    arrRowValues = New Object() {False, nz(docRs.Fields("Doc_Date").Value.ToString, ""), nz(docRs.Fields("Simuchin").Value.ToString, ""), nz(docRs.Fields("DocType").Value.ToString, ""), nz(docRs.Fields("Doc_Description").Value.ToString, ""), nz(docRs.Fields("ToWhomOffice").Value.ToString, ""), _
                     nz(docRs.Fields("DoC_Subject").Value.ToString, ""), nz(docRs.Fields("DocSubsubject").Value.ToString, ""), nz(docRs.Fields("AttorneyName").Value.ToString, ""), strFileName, True}
                     frstRow = True
                 End If
-                dataTable.LoadDataRow(arrobj, True)
+                dataTable.LoadDataRow(arrRowValues, True)
                 rowCount += 1
                 docRs.MoveNext()
             Loop
@@ -1237,7 +1236,7 @@ L0:
     ''' </summary>
     Private Function f_remove_symbol(ByVal s As String)
         On Error GoTo L0
-        Dim x As String
+        Dim strResult As String
         Dim i As Integer
         Dim j As Integer
 
@@ -1249,10 +1248,10 @@ L0:
                 j = 0
 
             Else
-                x = x & Mid(s, i, 1)
+                strResult = strResult & Mid(s, i, 1)
             End If
         Next
-        Return x
+        Return strResult
 L0:
     End Function
 
